@@ -1,0 +1,6 @@
+namespace WelleVex.ApiInternal.User
+{
+    internal class ChangePasswordModel
+    {
+    }
+}

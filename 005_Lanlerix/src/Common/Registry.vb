@@ -1,0 +1,36 @@
+Imports Microsoft.Win32
+Imports ticRegistry = Microsoft.Win32.Registry
+Namespace Common
+Public Class Registry
+    ''' <summary>
+    ''' A missing section is created before the default is returned, so even a read writes to
+    ''' LocalMachine.
+    ''' </summary>
+    Public Shared Function GetLocalMachineKeyValue(ByVal SectionName As String, ByVal KeyName As String, ByVal DefaultValue As String) As Object
+        Dim RegKey As RegistryKey = ticRegistry.LocalMachine.OpenSubKey(SectionName)
+        If RegKey Is Nothing Then
+            'Rejestr nie istnieje
+            ticRegistry.LocalMachine.CreateSubKey(SectionName)
+            Return DefaultValue
+        Else
+            ' DefaultValue also comes back when the section exists but KeyName is absent.
+            Return RegKey.GetValue(KeyName, DefaultValue)
+        End If
+    End Function
+    Public Shared Sub SetLocalMachineKeyValue(ByVal SectionName As String, ByVal KeyName As String, ByVal Value As String)
+        'SectionName -> To Dokad zapiszemy np "Software\ticketosModzer"
+        'KeyName -> Nazwa poidrowzialu np "DrukarkaLinux"
+        'Value -> Obiekt jaki chcemy wstawinc "127.0.0.1:515"
+        Dim RegKey As RegistryKey = ticRegistry.LocalMachine.OpenSubKey(SectionName, True)
+        If RegKey Is Nothing Then
+            'Rejestr nie istnieje
+            ticRegistry.LocalMachine.CreateSubKey(SectionName)
+            ' Opened again with write access because the key returned by CreateSubKey is not kept.
+            RegKey = ticRegistry.LocalMachine.OpenSubKey(SectionName, True)
+            RegKey.SetValue(KeyName, Value)
+        Else
+            RegKey.SetValue(KeyName, Value)
+        End If
+    End Sub
+End Class
+End Namespace

@@ -1,0 +1,4 @@
+Namespace Controls
+Public Class DynamicTextboxList
+End Class
+End Namespace
