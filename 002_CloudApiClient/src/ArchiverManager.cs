@@ -1,9 +1,8 @@
 using CloudApiClient.FormsViews;
-using CloudApiClient.WcfClient;
 using WelleVex.ApiInternal.Activation;
-using WelleVex.ApiInternal.ApiModels.ArchiverPlan;
-using WelleVex.ApiInternal.Response;
-using WelleVex.Application;
+using WelleVex.ApiInternal.Archiver;
+using WelleVex.ApiInternal.Responses.Activation;
+using WelleVex.ApiInternal.Application;
 using WelleVex.Enums;
 using System.Reflection;
 using System.Security;
@@ -47,7 +46,7 @@ namespace CloudApiClient
             var activationResult = Helpers.GetActivationOffline.CheckActivationOffline();
             // The name of the calling method ("CreateArchive" or "ShowArchives") goes to the form,
             // so renaming either method changes what the form receives.
-            using (EArchiverForm form = new EArchiverForm(true, AccessCode, Client, ApplicationName, VersionNumber, MethodBase.GetCurrentMethod().Name, activationResult.ArchiverPlan))
+            using (EArchiverForm form = new EArchiverForm(true, AccessCode, Client, ApplicationName, VersionNumber, MethodBase.GetCurrentMethod().Name, activationResult?.ArchiverPlan))
             {
                 // A null or empty access code shows a message instead of the form.
                 if (!string.IsNullOrEmpty(AccessCode))
@@ -65,7 +64,7 @@ namespace CloudApiClient
         {
             AccessCode = Helpers.ActivationHelper.ReadAccessCode();
             var activationResult = Helpers.GetActivationOffline.CheckActivationOffline();
-            using (EArchiverForm form = new EArchiverForm(true, AccessCode, Client, ApplicationName, VersionNumber,MethodBase.GetCurrentMethod().Name,  activationResult.ArchiverPlan))
+            using (EArchiverForm form = new EArchiverForm(true, AccessCode, Client, ApplicationName, VersionNumber,MethodBase.GetCurrentMethod().Name,  activationResult?.ArchiverPlan))
             {
                 if (!string.IsNullOrEmpty(AccessCode))
                 {

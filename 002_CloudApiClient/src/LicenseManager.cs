@@ -104,7 +104,7 @@ namespace CloudApiClient
                         if (chooseLicenseType.ShowDialog() == DialogResult.OK)
                         {
                             var activationResultModel = chooseLicenseType.ActivationResult;
-                            if (activationResultModel.Result == ActivationResult.ActivationSucceeded)
+                            if (activationResultModel.Result == ActivationResult.Success)
                             {
                                 this.SaveAccessCode(activationResultModel.ActivationCode);
                                 this.SaveOfflineLicenseModel(activationResultModel);
@@ -124,7 +124,7 @@ namespace CloudApiClient
                         activationResultModel = GetActivationOffline.CheckActivationOffline();
                     }
 
-                    if (activationResultModel == null || activationResultModel.Result != ActivationResult.ActivationSucceeded)
+                    if (activationResultModel == null || activationResultModel.Result != ActivationResult.Success)
                     {
                         MessageBox.Show(ActivationHelper.GetActivationResultMessage(activationResultModel));
                         using (ChooseLicenseType chooseLicenseType = new ChooseLicenseType(this.Client, this.ApplicationVersionId, this.ApplicationName, this.VersionNumber))
@@ -132,7 +132,7 @@ namespace CloudApiClient
                             if (chooseLicenseType.ShowDialog() == DialogResult.OK)
                             {
                                 var newActivationResultModel = chooseLicenseType.ActivationResult;
-                                if (newActivationResultModel.Result == ActivationResult.ActivationSucceeded)
+                                if (newActivationResultModel.Result == ActivationResult.Success)
                                 {
                                     this.SaveAccessCode(newActivationResultModel.ActivationCode);
                                     this.SaveOfflineLicenseModel(newActivationResultModel);
@@ -146,7 +146,7 @@ namespace CloudApiClient
 
                     this.SaveOfflineLicenseModel(activationResultModel);
 
-                    if (activationResultModel != null && activationResultModel.Result == ActivationResult.ActivationSucceeded)
+                    if (activationResultModel != null && activationResultModel.Result == ActivationResult.Success)
                     {
                         isLicensed = true;
                     }
@@ -193,13 +193,13 @@ namespace CloudApiClient
 
                 ApplicationState applicationState = this.CheckApplicationOnline();
 
-                if (applicationState == ApplicationState.Invalid)
+                if (applicationState == ApplicationState.ApplicationInvalid)
                 {
                     MessageBox.Show(Consts.ErrorMessage.ApplicationInvalid);
                     return;
                 }
 
-                if (applicationState == ApplicationState.NotAuthorized)
+                if (applicationState == ApplicationState.UserNotAuthorized)
                 {
                     MessageBox.Show(Consts.ErrorMessage.UserNotAuthorized);
                     this.RemoveAccessCode();
@@ -215,7 +215,7 @@ namespace CloudApiClient
                 }
 
                 ActivationResultModel activationResultModel = null;
-                if (applicationState == ApplicationState.Offline)
+                if (applicationState == ApplicationState.NoInternetAccess)
                 {
                     activationResultModel = GetActivationOffline.CheckActivationOffline();
                 }
@@ -224,16 +224,16 @@ namespace CloudApiClient
                     activationResultModel = this.CheckActivationOnline();
                 }
 
-                if (activationResultModel.Result != ActivationResult.ActivationSucceeded)
+                if (activationResultModel.Result != ActivationResult.Success)
                 {
                     MessageBox.Show(ActivationHelper.GetActivationResultMessage(activationResultModel));
                     return;
                 }
 
-                if (applicationState == ApplicationState.Offline)
+                if (applicationState == ApplicationState.NoInternetAccess)
                 {
                     applicationState = this.CheckApplicationOffline();
-                    if (applicationState == ApplicationState.MissMatchOffLine)
+                    if (applicationState == ApplicationState.ApplicationIsNotValidWithLocalLicense)
                     {
                         MessageBox.Show(Consts.ErrorMessage.ApplicationIsNotValidWithLocalLicense);
                         return;
@@ -289,13 +289,13 @@ namespace CloudApiClient
 
                 ApplicationState applicationState = this.CheckApplicationOnline();
 
-                if (applicationState == ApplicationState.Invalid)
+                if (applicationState == ApplicationState.ApplicationInvalid)
                 {
                     MessageBox.Show(Consts.ErrorMessage.ApplicationInvalid);
                     return;
                 }
 
-                if (applicationState == ApplicationState.NotAuthorized)
+                if (applicationState == ApplicationState.UserNotAuthorized)
                 {
                     MessageBox.Show(Consts.ErrorMessage.UserNotAuthorized);
                     this.RemoveAccessCode();
@@ -311,7 +311,7 @@ namespace CloudApiClient
                 }
 
                 ActivationResultModel activationResultModel = null;
-                if (applicationState == ApplicationState.Offline)
+                if (applicationState == ApplicationState.NoInternetAccess)
                 {
                     activationResultModel = GetActivationOffline.CheckActivationOffline();
                 }
@@ -320,16 +320,16 @@ namespace CloudApiClient
                     activationResultModel = this.CheckActivationOnline();
                 }
 
-                if (activationResultModel.Result != ActivationResult.ActivationSucceeded)
+                if (activationResultModel.Result != ActivationResult.Success)
                 {
                     MessageBox.Show(ActivationHelper.GetActivationResultMessage(activationResultModel));
                     return;
                 }
 
-                if (applicationState == ApplicationState.Offline)
+                if (applicationState == ApplicationState.NoInternetAccess)
                 {
                     applicationState = this.CheckApplicationOffline();
-                    if (applicationState == ApplicationState.MissMatchOffLine)
+                    if (applicationState == ApplicationState.ApplicationIsNotValidWithLocalLicense)
                     {
                         MessageBox.Show(Consts.ErrorMessage.ApplicationIsNotValidWithLocalLicense);
                         return;
@@ -345,9 +345,9 @@ namespace CloudApiClient
                     var licenseActivationResponse = showLicenseDialogForm.LicenseActivationResponse;
                     if (licenseActivationResponse != null)
                     {
-                        if (licenseActivationResponse.LicenseType == LicenseType.Internet)
+                        if (licenseActivationResponse.LicenseType == LicenseType.ProgramLicense)
                         {
-                            if (licenseActivationResponse.ActivationResultModel.Result == ActivationResult.ActivationSucceeded)
+                            if (licenseActivationResponse.ActivationResultModel.Result == ActivationResult.Success)
                             {
                                 this.SaveAccessCode(licenseActivationResponse.ActivationResultModel.ActivationCode);
                                 this.SaveOfflineLicenseModel(licenseActivationResponse.ActivationResultModel);
@@ -472,7 +472,7 @@ namespace CloudApiClient
         /// <returns>Returns the ApplicationState</returns>
         private ApplicationState CheckApplicationOnline()
         {
-            ApplicationState applicationState = ApplicationState.Invalid;
+            ApplicationState applicationState = ApplicationState.ApplicationInvalid;
             ApplicationRequestModel appRequestModel = new ApplicationRequestModel
             {
                 Name = this.ApplicationName,
@@ -484,7 +484,7 @@ namespace CloudApiClient
 
             this.Client.GetApplication(appRequestModel, (result, response) =>
             {
-                applicationState = ApplicationState.Valid;
+                applicationState = ApplicationState.ApplicationValid;
                 this.ApplicationVersionId = result.ApplicationVersionId;
                 handler.Set();
             }, response =>
@@ -492,11 +492,11 @@ namespace CloudApiClient
                 statusCode = response.Code;
                 if (response.Code == 401)
                 {
-                    applicationState = ApplicationState.NotAuthorized;
+                    applicationState = ApplicationState.UserNotAuthorized;
                 }
                 else
                 {
-                    applicationState = ApplicationState.Invalid;
+                    applicationState = ApplicationState.ApplicationInvalid;
                 }
 
                 handler.Set();
@@ -506,7 +506,7 @@ namespace CloudApiClient
 
             if (statusCode == -1)
             {
-                applicationState = ApplicationState.Offline;
+                applicationState = ApplicationState.NoInternetAccess;
             }
 
             return applicationState;
@@ -518,13 +518,13 @@ namespace CloudApiClient
         /// <returns>Returns the ApplicationState</returns>
         private ApplicationState CheckApplicationOffline()
         {
-            ApplicationState applicationState = ApplicationState.Invalid;
+            ApplicationState applicationState = ApplicationState.ApplicationInvalid;
             var activationResult = GetActivationOffline.CheckActivationOffline();
             if (activationResult != null)
             {
                 if (this.ApplicationName != activationResult.Application.Name || this.VersionNumber != activationResult.VersionNumber)
                 {
-                    applicationState = ApplicationState.MissMatchOffLine;
+                    applicationState = ApplicationState.ApplicationIsNotValidWithLocalLicense;
                 }
             }
 
@@ -580,7 +580,7 @@ namespace CloudApiClient
                 licenseParameters.Add("IsTrial", model.IsTrial.ToString());
                 licenseParameters.Add("ActivationDate", model.ActivationDate.Value.ToString());
                 licenseParameters.Add("ExpirationDate", model.ExpirationDate.Value.ToString());
-                licenseParameters.Add("IsBlocked", (model.Result == ActivationResult.Blocked).ToString());
+                licenseParameters.Add("IsBlocked", (model.Result == ActivationResult.LicenseIsBlocked).ToString());
 
                 if (model.ArchiverPlan != null)
                 {

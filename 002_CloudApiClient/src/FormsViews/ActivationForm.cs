@@ -13,7 +13,6 @@ using CloudApiClient.Helpers;
 using WelleVex.ApiInternal.Activation;
 using WelleVex.ApiInternal.Company;
 using WelleVex.Enums;
-using WelleVex.Helpers;
 using Newtonsoft.Json;
 using Newtonsoft.Json.Serialization;
 
@@ -256,7 +255,7 @@ namespace CloudApiClient.FormsViews
 
                  // Messages are shown only for a received result that is not Activated. After the
                  // error callback, ErrorHelper has already reported the failure.
-                 if (ActivationResult != null && ActivationResult.Result != WelleVex.Enums.ActivationResult.Activated)
+                 if (ActivationResult != null && ActivationResult.Result != WelleVex.Enums.ActivationResult.Success)
                     MessageBox.Show(ActivationHelper.GetActivationResultMessage(ActivationResult));
             }
             catch
@@ -266,7 +265,7 @@ namespace CloudApiClient.FormsViews
             
             // This sits outside the try so it runs after a caught exception as well. Setting
             // DialogResult closes the modal dialog.
-            if (ActivationResult != null && ActivationResult.Result == WelleVex.Enums.ActivationResult.Activated)
+            if (ActivationResult != null && ActivationResult.Result == WelleVex.Enums.ActivationResult.Success)
                 DialogResult = DialogResult.OK;
         }
 
@@ -316,7 +315,7 @@ namespace CloudApiClient.FormsViews
                         });
                 handler.WaitOne(-1);
 
-                if (ActivationResult != null && ActivationResult.Result != WelleVex.Enums.ActivationResult.Activated)
+                if (ActivationResult != null && ActivationResult.Result != WelleVex.Enums.ActivationResult.Success)
                     MessageBox.Show(ActivationHelper.GetActivationResultMessage(ActivationResult));
             }
             catch
@@ -324,7 +323,7 @@ namespace CloudApiClient.FormsViews
                 MessageBox.Show(ErrorMessage.UnknownException);
             }
             
-            if (ActivationResult != null && ActivationResult.Result == WelleVex.Enums.ActivationResult.Activated)
+            if (ActivationResult != null && ActivationResult.Result == WelleVex.Enums.ActivationResult.Success)
                 DialogResult = DialogResult.OK;
         }
 
@@ -420,7 +419,7 @@ namespace CloudApiClient.FormsViews
                         ActivationResult = JsonConvert.DeserializeObject<ActivationResultModel>(jsonResult);
                     }
 
-                    if (ActivationResult != null && ActivationResult.Result != WelleVex.Enums.ActivationResult.Activated)
+                    if (ActivationResult != null && ActivationResult.Result != WelleVex.Enums.ActivationResult.Success)
                         MessageBox.Show(ActivationHelper.GetActivationResultMessage(ActivationResult));
 
                     // The dialog closes with OK whatever result the decrypted file holds. The

@@ -1,8 +1,7 @@
 using CloudApiClient.Helpers;
-using CloudApiClient.WcfClient;
 using WelleVex.ApiInternal.Activation;
-using WelleVex.ApiInternal.Licenses;
-using WelleVex.ApiInternal.Response;
+using WelleVex.ApiInternal.License;
+using WelleVex.ApiInternal.Responses.Activation;
 using WelleVex.Enums;
 using System;
 using System.ComponentModel;

@@ -33,9 +33,9 @@ namespace CloudApiClient.FormsViews
             isOldestFileDeletingCheckBox.Checked = isConvert && isDelete;
             if (schedule != null)
             {
-                // A TimeSpan such as "14:30:00" is parsed by the picker as today at 14:30, and the
-                // "HH:mm" format shows only "14:30".
-                hourDateTimePicker.Text = schedule.ScheduleTime.ToString();
+                // The time is given in the picker's own "HH:mm" format ("14:30"), which every
+                // runtime's picker parses as today at 14:30.
+                hourDateTimePicker.Text = schedule.ScheduleTime.ToString(@"hh\:mm");
                 // Setting this to false fires stateScheduleCheckbox_CheckedChanged, so the label
                 // switches from "aktywny" to the inactive text.
                 stateScheduleCheckbox.Checked = schedule.IsActive;

@@ -116,22 +116,22 @@ namespace CloudApiClient.FormsViews
             // Each licence type shows at most one message. A type not listed here shows nothing.
             if (this.LicenseActivationResponse != null)
             {
-                if (this.LicenseActivationResponse.LicenseType == LicenseType.License)
+                if (this.LicenseActivationResponse.LicenseType == LicenseType.ProgramLicense)
                 {
                     MessageBox.Show(ActivationHelper.GetActivationResultMessage(this.LicenseActivationResponse.ActivationResultModel));
                 }
 
-                if (this.LicenseActivationResponse.LicenseType == LicenseType.ArchiverPlanForOneLicense)
+                if (this.LicenseActivationResponse.LicenseType == LicenseType.ArchiverOneStandLicense)
                 {
                     MessageBox.Show(ActivationHelper.GetArchiverActivationResultMessage(this.LicenseActivationResponse.ArchiverLicenseActivationResult));
                 }
 
-                if (this.LicenseActivationResponse.LicenseType == LicenseType.ArchiverPlanForCompanyLicense)
+                if (this.LicenseActivationResponse.LicenseType == LicenseType.ArchiverCompanyLicense)
                 {
                     MessageBox.Show(ActivationHelper.GetArchiverActivationResultMessage(this.LicenseActivationResponse.ArchiverLicenseActivationResult));
                 }
 
-                if (this.LicenseActivationResponse.LicenseType == LicenseType.Unknown)
+                if (this.LicenseActivationResponse.LicenseType == LicenseType.InvalidLicense)
                 {
                     MessageBox.Show(ErrorMessage.InvalidLicense);
                 }
@@ -142,7 +142,7 @@ namespace CloudApiClient.FormsViews
             // Archiver plan results are reported but do not refresh the labels. The public
             // ActivationResult then holds the new licence for the caller.
             if (this.LicenseActivationResponse != null && this.LicenseActivationResponse.ActivationResultModel != null 
-                && this.LicenseActivationResponse.ActivationResultModel.Result == ActivationResult.ActivationSuccessful)
+                && this.LicenseActivationResponse.ActivationResultModel.Result == WelleVex.Enums.ActivationResult.Success)
             {
                 this.ActivationResult = this.LicenseActivationResponse.ActivationResultModel;
 
