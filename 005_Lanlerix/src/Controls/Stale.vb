@@ -38,6 +38,9 @@ Namespace Controls
             Extended
             Help
             Close
+            Refresh
+            CancelEdit
+            Save
         End Enum
 
     End Module

@@ -881,6 +881,17 @@ Public Class XPanel
         End If
     End Sub
 
+    ''' <summary>
+    ''' One chevron 8 px wide and 4 px high with its top at y: pointing up for direction -1, down for 1.
+    ''' </summary>
+    Private Sub DrawChevronAIC(ByVal g As Graphics, ByVal x As Integer, ByVal y As Integer, ByVal direction As Integer)
+        Dim tip As Integer = If(direction < 0, y, y + 4)
+        Dim ends As Integer = If(direction < 0, y + 4, y)
+        Using pen As New Pen(Color.RoyalBlue, 2)
+            g.DrawLines(pen, New Point() {New Point(x, ends), New Point(x + 4, tip), New Point(x + 8, ends)})
+        End Using
+    End Sub
+
     Private Function DrawChevronArrowsInCircle(ByVal g As Graphics, ByVal OffsetY As Integer) As Integer
 
         'DRAW WHITE CIRCLE WITH BLUE BORDER

@@ -462,7 +462,7 @@ Namespace Controls
             For i = 0 To dt.Rows.Count - 1
                 ' Column 0 is the value, column 1 the shown text, with a fallback text where
                 ' column 1 is null.
-                Me.Items.Add(New WindowListBoxItem(dt.Rows(i)(0), Common.ADONET.CorrectNull(dt.Rows(i)(1), "Brak nazwy")))
+                Me.Items.Add(New WindowListBoxItem(dt.Rows(i)(0), Lanlerix.Common.ADONET.CorrectNull(dt.Rows(i)(1), "Brak nazwy")))
             Next
         End Sub
 

@@ -8,8 +8,8 @@ Public Class VariableInFile
     Dim _xml As IniFileReader
 
     Public Sub New(ByVal XMLFileName As String)
-        _xml = New IniFileReader(MyApplication.CurrentDirectory() & XMLFileName)
-        _xml.OutputFilename = XMLFileName
+        _xml = New IniFileReader(My.MyApplication.CurrentDirectory() & XMLFileName)
+        _xml.OutputFilename = My.MyApplication.CurrentDirectory() & XMLFileName
     End Sub
 
     Public Sub Close()
