@@ -217,7 +217,7 @@ Public Class cLicencjonowanie
         Return api.IsProgramLicensed(cloudDict)
     End Function
 
-    Private Function GetCloudName() As String
+    Friend Function GetCloudName() As String
 
         Select Case _programType
             Case DbManager.enProgram.KPiR, DbManager.enProgram.KPiRPlus
@@ -371,7 +371,7 @@ Public Class cLicencjonowanie
     End Function
 
     Private Function ProgramFileName() As String
-        Dim Pth As String = MyApplication.CurrentDirectory()
+        Dim Pth As String = My.MyApplication.CurrentDirectory()
 
         Dim ProgramName As String = Pth & "\" & GetFileName()
         Return ProgramName
