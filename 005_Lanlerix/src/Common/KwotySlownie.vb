@@ -28,9 +28,9 @@ Public Class KwotySlownie
         Dim sDziesiatkiGroszy, sNazwaGroszy, sGrosze As String
         ' The sign is dropped, so -12.50 is spelled the same as 12.50.
         Kwota = System.Math.Abs(Kwota)
-        ' Above fifteen integer digits the amount is refused with a message box, and the number
-        ' itself comes back as text instead of words.
-        If Kwota > 999999999999999D Then
+        ' Billions are the largest group it can spell, so from 10^12 on the amount is refused with a
+        ' message box, and the number itself comes back as text instead of words.
+        If Kwota >= 1000000000000D Then
             MsgBox("Kwota - " & Kwota & " - jest za duża. Nie potrafię przedstawić jej słownie", MsgBoxStyle.Exclamation, "Przekroczony zakres")
             Return Kwota
         End If
@@ -66,14 +66,14 @@ Public Class KwotySlownie
         End If
 
         ' Counts 0 and 1 are shifted to rows 20 and 21. Row 20 gives no name for an empty group
-        ' and row 21 gives the singular. From 20 upward only the last digit picks the form, so 22
-        ' takes the row for 2 and 25 the row for 5.
+        ' and row 21 gives the singular. From 20 upward Wiersz picks the form, so 22 takes the row
+        ' for 2, 25 the row for 5 and 112 the row for 12.
         If Val(strMiliardy) < 2 Then
             sNazwaMiliardow = tslownie(7, Val(strMiliardy) + 20)
         ElseIf Val(strMiliardy) < 20 Then
             sNazwaMiliardow = tslownie(7, Val(strMiliardy))
         Else
-            sNazwaMiliardow = tslownie(7, Val(Right(strMiliardy, 1)))
+            sNazwaMiliardow = tslownie(7, Wiersz(strMiliardy))
         End If
 
         ' Joining with a space and then trimming drops the separator whenever one part is empty,
@@ -94,7 +94,7 @@ Public Class KwotySlownie
         ElseIf Val(strMiliony) < 20 Then
             sNazwaMilionow = tslownie(6, Val(strMiliony))
         Else
-            sNazwaMilionow = tslownie(6, Val(Right(strMiliony, 1)))
+            sNazwaMilionow = tslownie(6, Wiersz(strMiliony))
         End If
 
         sMiliony = Trim(sSetkiMilionow & " " & sDziesiatkiMilionow)
@@ -113,7 +113,7 @@ Public Class KwotySlownie
         ElseIf Val(strTysiace) < 20 Then
             sNazwaTysiecy = tslownie(5, Val(strTysiace))
         Else
-            sNazwaTysiecy = tslownie(5, Val(Right(strTysiace, 1)))
+            sNazwaTysiecy = tslownie(5, Wiersz(strTysiace))
         End If
 
         sTysiace = Trim(sSetkiTysiecy & " " & sDziesiatkiTysiecy)
@@ -136,7 +136,7 @@ Public Class KwotySlownie
         ElseIf Val(strJednostki) < 100 Then
             sNazwaZlotych = tslownie(4, Val(Right(strJednostki, 1)))
         Else
-            sNazwaZlotych = tslownie(4, Val(Right(strJednostki, 1)))
+            sNazwaZlotych = tslownie(4, Wiersz(strJednostki))
         End If
 
         ' The złoty name is left off here and added only after all groups are joined, so it
@@ -186,6 +186,15 @@ Public Class KwotySlownie
         sKwota = Trim(sKwota & " " & sGrosze)
         Return sKwota
 
+    End Function
+
+    ''' <summary>
+    ''' The row of a group's name for counts from 20 up: a group ending in 10 to 19 takes the form of
+    ''' that teen (112 000 is "sto dwanaście tysięcy"), any other the form of its last digit.
+    ''' </summary>
+    Private Function Wiersz(ByVal Grupa As String) As Integer
+        If Val(Right(Grupa, 2)) < 20 Then Return Val(Right(Grupa, 2))
+        Return Val(Right(Grupa, 1))
     End Function
 
     ''' <summary>
