@@ -164,9 +164,12 @@ namespace CloudApiClient
                 }
                 catch (WebException ex)
                 {
-                    var response = ex.Response as HttpWebResponse;
-                    serviceResponse.Code = response == null ? -1 : (int)response.StatusCode;
-                    serviceResponse.ErrorMessage = response == null ? ex.Message : Encoding.UTF8.GetString(ReadAll(response));
+                    // The error response is closed too, or its connection stays taken and later calls wait.
+                    using (var response = ex.Response as HttpWebResponse)
+                    {
+                        serviceResponse.Code = response == null ? -1 : (int)response.StatusCode;
+                        serviceResponse.ErrorMessage = response == null ? ex.Message : Encoding.UTF8.GetString(ReadAll(response));
+                    }
                 }
                 catch (Exception ex)
                 {
