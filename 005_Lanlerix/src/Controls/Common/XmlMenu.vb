@@ -60,6 +60,7 @@ Public Class XmlMenu
             _Values.Add(dr(i)(1).ToString, "K" & i)
         Next
         _menu = New ContextMenu(mi)
+        mCurrentViewIndex = 0
         ' An index past the last item falls back to 0. An index of -1 leaves nothing checked and
         ' raises no event; for example, 5 on a 3-item menu selects item 0.
         If StartViewIndex > dr.Length - 1 Then
@@ -88,6 +89,7 @@ Public Class XmlMenu
             _Values.Add(dt.Rows(i)(0).ToString, "K" & i)
         Next
         _menu = New ContextMenu(mi)
+        mCurrentViewIndex = 0
         If StartViewIndex > dt.Rows.Count - 1 Then
             StartViewIndex = 0
         End If
@@ -100,7 +102,7 @@ Public Class XmlMenu
 
     Public Sub SetView(ByVal Index As Integer)
         If _Checked Then
-            ' Before the first selection mCurrentViewIndex is 0, so item 0 is the one unchecked.
+            ' A newly loaded menu starts at 0 (the loaders reset it), so item 0 is the one unchecked.
             _menu.MenuItems(mCurrentViewIndex).Checked = False
         End If
         mCurrentViewIndex = Index
