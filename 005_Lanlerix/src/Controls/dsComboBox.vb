@@ -28,6 +28,12 @@ Namespace Controls
         Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
             Select Case m.Msg
                 Case LibWrapper.WM_NC_PAINT
+                    ' user32 exists on Windows only; elsewhere (Mono) the base paints the frame and
+                    ' WM_PAINT below draws the flat border.
+                    If Environment.OSVersion.Platform <> PlatformID.Win32NT Then
+                        MyBase.WndProc(m)
+                        Return
+                    End If
                     Dim IhDC As IntPtr
                     Dim LGraphics As Graphics
 
