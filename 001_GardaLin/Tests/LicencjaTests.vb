@@ -20,11 +20,12 @@ Public Class LicencjaTests
     End Function
 
     ''' <summary>
-    ''' Runs the program's own Sub Main; returns the caption of the main window, Nothing when none opened.
+    ''' Runs the program's own Sub Main; returns the caption of the main window, Nothing when none opened,
+    ''' and the messages shown.
     ''' </summary>
-    Private Shared Function Start(ByVal driver As Func(Of Action(Of Form), UiDriver), ByVal script As Action(Of Form), ByVal ParamArray args() As String) As String
+    Private Shared Function Start(ByVal script As Action(Of Form), ByRef messages As List(Of String), ByVal ParamArray args() As String) As String
         Dim caption As String = Nothing
-        Using d As UiDriver = driver(Sub(form)
+        Using driver As New UiDriver(Sub(form)
                                          If TypeOf form Is frmMain Then
                                              caption = form.Text
                                              form.Close()
@@ -33,6 +34,7 @@ Public Class LicencjaTests
                                          End If
                                      End Sub)
             GetType(frmMain).Assembly.GetType("GardaLin.Program").GetMethod("Main", BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic).Invoke(Nothing, New Object() {args})
+            messages = driver.Messages
         End Using
         Return caption
     End Function
@@ -45,18 +47,13 @@ Public Class LicencjaTests
     <Fact>
     Public Sub FirstStartAsksForUserDataThenOpensTheMainWindowInDemo()
         Dim messages As List(Of String) = Nothing
-        Dim caption As String = Start(Function(s)
-                                          Dim d As New UiDriver(s)
-                                          messages = d.Messages
-                                          Return d
-                                      End Function,
-                                      Sub(form)
+        Dim caption As String = Start(Sub(form)
                                           Assert.False(UiDriver.Find(Of Button)(form, "btnDalej").Enabled)
                                           UiDriver.Find(Of TextBox)(form, "txtDane").Text = "Firma Test, Polna 1, Warszawa"
                                           UiDriver.Click(form, "btnZapiszDane")
                                           Assert.StartsWith("Wersja demonstracyjna. Pozostało dni: 61", UiDriver.Find(Of Label)(form, "lblStan").Text)
                                           UiDriver.Click(form, "btnDalej")
-                                      End Sub)
+                                      End Sub, messages)
 
         Assert.Equal("Kadry, Płace i ZUS PRO - Wersja demonstracyjna - nielicencjonowana", caption)
         Assert.Equal({"Dane zostały zapisane. Rozpoczęto okres demonstracyjny."}, messages)
@@ -65,7 +62,7 @@ Public Class LicencjaTests
 
     <Fact>
     Public Sub CancelInTheLicenceWindowEndsTheProgram()
-        Dim caption As String = Start(Function(s) New UiDriver(s), Sub(form) UiDriver.Click(form, "btnZakoncz"), "KPiR")
+        Dim caption As String = Start(Sub(form) UiDriver.Click(form, "btnZakoncz"), Nothing, "KPiR")
         Assert.Null(caption)
     End Sub
 
@@ -147,12 +144,7 @@ Public Class LicencjaTests
     <Fact>
     Public Sub CloudLicenceRefusedByTheServerEndsTheProgram()
         Dim messages As List(Of String) = Nothing
-        Dim caption As String = Start(Function(s)
-                                          Dim d As New UiDriver(s)
-                                          messages = d.Messages
-                                          Return d
-                                      End Function,
-                                      Sub(form)
+        Dim caption As String = Start(Sub(form)
                                           If TypeOf form Is CloudApiClient.FormsViews.ChooseLicenseType Then
                                               UiDriver.Find(Of RadioButton)(form, "demoLicenseRadioButton").Checked = True
                                               UiDriver.Click(form, "chooseLicenseTypeButton")
@@ -163,7 +155,7 @@ Public Class LicencjaTests
                                               UiDriver.Click(form, "loginButton")
                                               form.Close()
                                           End If
-                                      End Sub, "/cloud")
+                                      End Sub, messages, "/cloud")
 
         Assert.Null(caption)
         Assert.Equal({CloudApiClient.Consts.ActionMessage.LoginFailed}, messages)
