@@ -57,6 +57,17 @@ Public Class DataTests
     End Sub
 
     <Fact>
+    Public Sub DeletionAsksTheTablesAllowDeleteFunction()
+        ADONET.ExecuteQuery(_cn, "CREATE FUNCTION dbo.miasta_allowdelete(@id int) RETURNS int AS BEGIN RETURN (SELECT CASE WHEN EXISTS (SELECT 1 FROM firmy WHERE miasto=@id) THEN 0 ELSE 1 END) END")
+        ADONET.ExecuteQuery(_cn, "INSERT INTO miasta (name) VALUES ('Opole')")
+        Dim row As DataRow = ADONET.GetQuery(_cn, "SELECT * FROM miasta WHERE id=1").Rows(0)
+        Assert.False(ADONET.UpdateRow(_cn, "miasta", row, ADONET.UpdateRowType.Delete, 1))
+        Assert.True(ADONET.IsRecord(_cn, "SELECT * FROM miasta WHERE id=1"))
+        Assert.True(ADONET.UpdateRow(_cn, "miasta", row, ADONET.UpdateRowType.Delete, 3))
+        Assert.False(ADONET.IsRecord(_cn, "SELECT * FROM miasta WHERE id=3"))
+    End Sub
+
+    <Fact>
     Public Sub StoredProcedureIsCalledWithItsParameters()
         ADONET.ExecuteQuery(_cn, "CREATE PROCEDURE dbo.firmy_w_miescie @miasto int AS SELECT id, nazwa FROM firmy WHERE miasto=@miasto")
         Dim table As DataTable = ADONET.GetTableFromStoredProcedure(_cn, "firmy_w_miescie", New SqlParameter("@miasto", 2))

@@ -24,6 +24,7 @@ namespace SqlServerStub
     {
         private static readonly ConcurrentDictionary<string, SqliteConnection> Keepers = new ConcurrentDictionary<string, SqliteConnection>(StringComparer.OrdinalIgnoreCase);
         private static readonly ConcurrentDictionary<string, Procedure> Procedures = new ConcurrentDictionary<string, Procedure>(StringComparer.OrdinalIgnoreCase);
+        private static readonly ConcurrentDictionary<string, KeyValuePair<string, string>> Functions = new ConcurrentDictionary<string, KeyValuePair<string, string>>(StringComparer.OrdinalIgnoreCase);
         private static readonly object Lock = new object();
         private static readonly string Keywords = "SELECT|INSERT|UPDATE|DELETE|SET|CREATE|DROP|ALTER|EXEC|EXECUTE|DECLARE|IF";
 
@@ -57,6 +58,13 @@ namespace SqlServerStub
             byte done = inProcedure ? (byte)0xFF : (byte)0xFD;
             lock (Lock)
             {
+                Match function = Regex.Match(batch, @"^\s*CREATE\s+FUNCTION\s+([\w\.\[\]]+)\s*\(\s*(@\w+)[^)]*\).*?\bRETURN\s*\((.*)\)\s*END\s*$", RegexOptions.IgnoreCase | RegexOptions.Singleline);
+                if (function.Success)
+                {
+                    Functions[database + "." + Bare(function.Groups[1].Value)] = new KeyValuePair<string, string>(function.Groups[2].Value, function.Groups[3].Value);
+                    w.Done(done, 0, 0);
+                    return;
+                }
                 if (Regex.IsMatch(batch, @"^\s*CREATE\s+PROC(EDURE)?\b", RegexOptions.IgnoreCase))
                 {
                     CreateProcedure(batch);
@@ -125,6 +133,13 @@ namespace SqlServerStub
                 return;
             }
 
+            Match allowDelete = Regex.Match(statement, @"^SELECT\s+(?:dbo\.)?(\w+_allowdelete)\((.+)\)\s+AS\s+(\w+)$", RegexOptions.IgnoreCase);
+            if (allowDelete.Success)
+            {
+                AllowDelete(allowDelete.Groups[1].Value, allowDelete.Groups[2].Value, allowDelete.Groups[3].Value, w, done, more);
+                return;
+            }
+
             using (var command = connection.CreateCommand())
             {
                 command.CommandText = Translate(statement);
@@ -164,6 +179,25 @@ namespace SqlServerStub
                     WriteRows(w, described, rows, done, more);
                 }
             }
+        }
+
+        /// <summary>
+        /// The answer of a table's &lt;table&gt;_allowdelete(id) function; 1 (may delete) for a table without one.
+        /// </summary>
+        private void AllowDelete(string name, string id, string alias, TdsWriter w, byte done, int more)
+        {
+            object answer = 1L;
+            KeyValuePair<string, string> function;
+            if (Functions.TryGetValue(database + "." + name, out function))
+            {
+                using (var command = connection.CreateCommand())
+                {
+                    command.CommandText = Translate(function.Value);
+                    command.Parameters.AddWithValue(function.Key, id);
+                    answer = command.ExecuteScalar();
+                }
+            }
+            WriteRows(w, new List<Column> { new Column { Name = alias, Kind = Kind.Int } }, new List<object[]> { new[] { answer } }, done, more);
         }
 
         /// <summary>
