@@ -15,9 +15,9 @@ Public Class ListTests
 
     <Fact>
     Public Sub ListViewShowsFriendlyHeadersSortsByColumnAndHidesFromItsMenu()
-        File.WriteAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "mapowanie_lv.xml"),
+        XmlTests.Plik("mapowanie_lv.xml",
             "<sections><section name=""fields""><item key=""nazwa"" value=""Nazwa firmy"" /></section></sections>")
-        File.WriteAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "menu.xml"),
+        XmlTests.Plik("menu.xml",
             "<sections><section name=""listview"" count=""1""><item id=""1"" t=""Ukryj"" C=""hide.akt"" i=""0"" p=""0"" /></section></sections>")
         Dim folder As String = Environment.CurrentDirectory
         Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory

@@ -5,9 +5,7 @@ Imports Lanlerix.Controls.Managers
 
 Public Class PanelMenuTests
     Private Shared Function Plik(ByVal name As String, ByVal xml As String) As String
-        Dim path As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, name)
-        File.WriteAllText(path, xml)
-        Return path
+        Return IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, XmlTests.Plik(name, xml))
     End Function
 
     <Fact>

@@ -1,7 +1,10 @@
 Imports Lanlerix.Common.Xml
 
 Public Class XmlTests
-    Private Shared Function Plik(ByVal name As String, ByVal xml As String) As String
+    ''' <summary>
+    ''' Writes an XML file into the application folder; returns its name.
+    ''' </summary>
+    Friend Shared Function Plik(ByVal name As String, ByVal xml As String) As String
         File.WriteAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, name), "<?xml version=""1.0"" encoding=""utf-8""?>" & vbNewLine & xml)
         Return name
     End Function
