@@ -166,9 +166,10 @@ namespace SqlServerStub
                     }
                     var described = new List<Column>();
                     var schema = reader.GetSchemaTable();
+                    bool identity = Regex.IsMatch(statement, @"^SELECT\s+last_insert_rowid|SCOPE_IDENTITY", RegexOptions.IgnoreCase);
                     for (int c = 0; c < reader.FieldCount; c++)
                     {
-                        string declared = Regex.IsMatch(statement, @"^SELECT\s+last_insert_rowid|SCOPE_IDENTITY", RegexOptions.IgnoreCase) ? "bigint" : FullType(schema.Rows[c], reader.GetDataTypeName(c));
+                        string declared = identity ? "bigint" : FullType(schema.Rows[c], reader.GetDataTypeName(c));
                         if (declared.Equals("INTEGER", StringComparison.OrdinalIgnoreCase) || declared.Equals("REAL", StringComparison.OrdinalIgnoreCase) || declared.Equals("TEXT", StringComparison.OrdinalIgnoreCase) || declared.Equals("BLOB", StringComparison.OrdinalIgnoreCase))
                         {
                             declared = string.Empty;
