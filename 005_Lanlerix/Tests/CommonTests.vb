@@ -7,7 +7,9 @@ Public Class CommonTests
     Public Sub AmountIsSpelledInPolishWords()
         Dim k As New KwotySlownie
         Assert.Equal("jeden milion dwieście trzydzieści cztery tysiące pięćset sześćdziesiąt siedem złotych 89/100", k.Slownie(1234567.89D))
-        Assert.Equal("dwa miliardy jeden złoty 5/100", k.Slownie(2000000001.05D))
+        Assert.Equal("dwa miliardy jeden złotych 5/100", k.Slownie(2000000001.05D))
+        Assert.Equal("jeden tysiąc jeden złotych", k.Slownie(1001D))
+        Assert.Equal("jeden złoty", k.Slownie(1D))
         Assert.Equal("40/100", k.Slownie(0.4D))
     End Sub
 

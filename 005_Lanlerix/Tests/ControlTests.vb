@@ -26,6 +26,14 @@ Public Class ControlTests
         Assert.Equal("Nieprawidłowa ilość minut!", Checked(box, "8,5"))
         Assert.Equal("Nieprawidłowa ilość minut!", Checked(box, "8,75"))
         Assert.Equal("", Checked(box, "8,30"))
+
+        ' A malformed entry gets the type message and stays as typed when the box is left.
+        box = New dsTextBox With {.Type = GetType(Date)}
+        box.Text = "31-02-2009"
+        GetType(dsTextBox).GetMethod("OnLostFocus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(box, New Object() {EventArgs.Empty})
+        Assert.Equal("31-02-2009", box.Text)
+        Assert.Equal("To nie jest data!", box.ErrorMessage)
+        Assert.False(box.IsValid)
     End Sub
 
     <Fact>
@@ -48,6 +56,7 @@ Public Class ControlTests
         Assert.Equal("14", combo.DbStringValue)
 
         Dim yesNo As New dsComboBoxBool
+        Assert.Equal({"Tak", "Nie"}, yesNo.Items.Cast(Of String)())
         yesNo.Value = False
         Assert.Equal("Nie", yesNo.Text)
         yesNo.Value = "True"
@@ -67,6 +76,19 @@ Public Class ControlTests
         Assert.Equal("Wymagane jest wypełnienie tego pola.", message)
         Assert.False(Validate.ValidateKeyChar(Validate.iValidate.enValidateMode.vmNumber, "a"c, message))
         Assert.True(Validate.ValidateKeyChar(Validate.iValidate.enValidateMode.vmKodPocztowy, "-"c, message))
+
+        Dim valid = Function(mode As Validate.iValidate.enValidateMode, value As String) Validate.ValidateString(mode, False, value, message)
+        Assert.True(valid(Validate.iValidate.enValidateMode.vmKodPocztowy, "00-950"))
+        Assert.False(valid(Validate.iValidate.enValidateMode.vmKodPocztowy, "00950"))
+        Assert.Equal("To nie jest kod pocztowy (prawidłowy format 'dd-ddd')", message)
+        Assert.True(valid(Validate.iValidate.enValidateMode.vmNip, "123-456-32-18"))
+        Assert.True(valid(Validate.iValidate.enValidateMode.vmNip, "5260001246"))
+        Assert.False(valid(Validate.iValidate.enValidateMode.vmNip, "1234563217"))
+        Assert.Equal("To nie jest prawidłowy numer NIP.", message)
+        Assert.True(valid(Validate.iValidate.enValidateMode.vmPesel, "44051401359"))
+        Assert.False(valid(Validate.iValidate.enValidateMode.vmPesel, "44051401358"))
+        Assert.Equal("To nie jest prawidłowy numer PESEL.", message)
+        Assert.False(valid(Validate.iValidate.enValidateMode.vmPesel, "4405140135"))
     End Sub
 
     <Fact>

@@ -7,9 +7,11 @@ Public Class ListTests
         dt.Columns.Add("ID", GetType(Integer))
         dt.Columns.Add("nazwa", GetType(String))
         dt.Columns.Add("ilosc", GetType(Integer))
-        dt.Rows.Add(1, "Gamma", 30)
-        dt.Rows.Add(2, "Alfa", 5)
-        dt.Rows.Add(3, "Beta", 120)
+        dt.Columns.Add("obrot", GetType(Decimal))
+        dt.Rows.Add(1, "Gamma", 30, 300D)
+        dt.Rows.Add(2, "Alfa", 5, 5D)
+        dt.Rows.Add(3, "Beta", 120, 20D)
+        dt.Rows.Add(4, "Alfa", 60, 7.5D)
         Return dt
     End Function
 
@@ -17,35 +19,61 @@ Public Class ListTests
     Public Sub ListViewShowsFriendlyHeadersSortsByColumnAndHidesFromItsMenu()
         XmlTests.Plik("mapowanie_lv.xml",
             "<sections><section name=""fields""><item key=""nazwa"" value=""Nazwa firmy"" /></section></sections>")
-        XmlTests.Plik("menu.xml",
-            "<sections><section name=""listview"" count=""1""><item id=""1"" t=""Ukryj"" C=""hide.akt"" i=""0"" p=""0"" /></section></sections>")
+        Dim keys As String() = {"hide.akt", "show.all", "mark.akt", "unmark.akt", "mark.different", "autosize"}
+        XmlTests.Plik("menu.xml", "<sections><section name=""listview"" count=""6"">" &
+            String.Concat(keys.Select(Function(k, i) "<item id=""" & i + 1 & """ t=""" & k & """ C=""" & k & """ i=""0"" p=""0"" />")) & "</section></sections>")
         Dim folder As String = Environment.CurrentDirectory
         Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
         Try
-            Using form As New Form
+            Using form As New Form With {.StartPosition = FormStartPosition.Manual, .Location = New Point(700, 600), .TopMost = True}
                 Dim view As New ListView With {.View = System.Windows.Forms.View.Details, .Dock = DockStyle.Fill}
                 form.Controls.Add(view)
                 form.Show()
                 Dim list As New ExtendedListView(view, "mapowanie_lv.xml")
                 list.FillFromDT(Firmy())
-                Assert.Equal({"[>] Nazwa firmy", "Ilosc"}, view.Columns.Cast(Of ColumnHeader)().Select(Function(c) c.Text))
-                Assert.Equal({"Alfa", "Beta", "Gamma"}, view.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
+                Assert.Equal({"[>] Nazwa firmy", "Ilosc", "Obrot"}, view.Columns.Cast(Of ColumnHeader)().Select(Function(c) c.Text))
+                Assert.Equal({"Alfa", "Alfa", "Beta", "Gamma"}, view.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
+                ' Once the list is painted (its white body), its header strip shows above it, not white.
+                Dim strip As Rectangle = view.RectangleToScreen(New Rectangle(view.ClientSize.Width - 4, 8, 1, view.ClientSize.Height - 12))
+                Using shot As New Bitmap(1, strip.Height)
+                    UiDriver.WaitFor(Function()
+                                         Graphics.FromImage(shot).CopyFromScreen(strip.Location, Point.Empty, strip.Size)
+                                         Return shot.GetPixel(0, strip.Height - 1).ToArgb() = Color.White.ToArgb() AndAlso shot.GetPixel(0, 0).ToArgb() <> Color.White.ToArgb()
+                                     End Function)
+                End Using
 
-                Dim onColumnClick As MethodInfo = GetType(ListView).GetMethod("OnColumnClick", BindingFlags.NonPublic Or BindingFlags.Instance)
-                onColumnClick.Invoke(view, New Object() {New ColumnClickEventArgs(1)})
-                Assert.Equal({"2", "1", "3"}, view.Items.Cast(Of ListViewItem)().Select(Function(i) CStr(i.Tag)))
-                Assert.Equal("[>] Ilosc", view.Columns(1).Text)
-                onColumnClick.Invoke(view, New Object() {New ColumnClickEventArgs(1)})
-                Assert.Equal("[<] Ilosc", view.Columns(1).Text)
-
-                list.CurrentID = 2
-                Assert.Equal(2L, list.CurrentID)
                 Dim onMouseUp As MethodInfo = GetType(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic Or BindingFlags.Instance)
                 onMouseUp.Invoke(view, New Object() {New MouseEventArgs(MouseButtons.Right, 1, 10, 10, 0)})
                 Dim popup As Crownwood.Magic.Menus.PopupMenu = CType(GetType(ExtendedListView).GetField("_ContextMenu", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(list), Crownwood.Magic.Menus.PopupMenu)
-                popup.MenuCommands(0).PerformClick()
-                Assert.Equal(2, view.Items.Count)
+                Dim menu As Action(Of String) = Sub(key) popup.MenuCommands(Array.IndexOf(keys, key)).PerformClick()
+                list.CurrentID = 4
+                menu("mark.different")
+                Assert.Equal({False, False, True, True}, view.Items.Cast(Of ListViewItem)().Select(Function(i) i.BackColor = Color.LightGreen))
+
+                Dim onColumnClick As MethodInfo = GetType(ListView).GetMethod("OnColumnClick", BindingFlags.NonPublic Or BindingFlags.Instance)
+                onColumnClick.Invoke(view, New Object() {New ColumnClickEventArgs(1)})
+                Assert.Equal({"2", "1", "4", "3"}, view.Items.Cast(Of ListViewItem)().Select(Function(i) CStr(i.Tag)))
+                Assert.Equal("[>] Ilosc", view.Columns(1).Text)
+                onColumnClick.Invoke(view, New Object() {New ColumnClickEventArgs(1)})
+                Assert.Equal("[<] Ilosc", view.Columns(1).Text)
+                ' Amounts sort by value, not as text ("20,00" before "5,00").
+                onColumnClick.Invoke(view, New Object() {New ColumnClickEventArgs(2)})
+                Assert.Equal({"2", "4", "3", "1"}, view.Items.Cast(Of ListViewItem)().Select(Function(i) CStr(i.Tag)))
+
+                list.CurrentID = 4
+                Assert.Equal(4L, list.CurrentID)
+                menu("mark.akt")
+                Assert.Equal(Color.LightGreen, view.SelectedItems(0).BackColor)
+                menu("unmark.akt")
+                Assert.Equal(Color.LemonChiffon, view.SelectedItems(0).BackColor)
+                menu("hide.akt")
+                Assert.Equal(3, view.Items.Count)
                 Assert.Equal(-1L, list.CurrentID)
+                menu("show.all")
+                Assert.Equal(4, view.Items.Count)
+                view.Columns(0).Width = 5
+                menu("autosize")
+                Assert.True(view.Columns(0).Width >= 40)
             End Using
         Finally
             Environment.CurrentDirectory = folder
@@ -71,6 +99,8 @@ Public Class ListTests
             list.CurrentID = "9"
             Assert.Equal("Gdańsk", list.CurrentText)
             Assert.Equal(4L, list(0))
+            list.CurrentID = "5"
+            Assert.Equal(-1, combo.SelectedIndex)
 
             Dim fields As New ExtendedFields(New ExtendedFieldBase() {New ExtendedFieldBase(nazwa), New ExtendedFieldBase(ilosc)})
             fields.Show(Firmy().Rows(2))

@@ -127,10 +127,10 @@ Public Class KwotySlownie
             sDziesiatkiZlotych = tslownie(1, Val(Mid(strJednostki, 2, 1))) & " " & tslownie(0, Val(Right(strJednostki, 1)))
         End If
 
-        ' Unlike the higher groups, row 20 here gives "złotych". So a round amount like 1000.00
-        ' still ends in "złotych", because the name looks only at the last three digits.
-        If Val(strJednostki) < 2 Then
-            sNazwaZlotych = tslownie(4, Val(strJednostki) + 20)
+        ' Unlike the higher groups, row 20 here gives "złotych", so a round amount like 1000.00
+        ' ends in "złotych". Only a whole amount of 1 takes "złoty"; 1001 ends in "złotych".
+        If Int(Kwota) < 2 Then
+            sNazwaZlotych = tslownie(4, Int(Kwota) + 20)
         ElseIf Val(strJednostki) < 20 Then
             sNazwaZlotych = tslownie(4, Val(strJednostki))
         ElseIf Val(strJednostki) < 100 Then

@@ -4,9 +4,9 @@ Namespace Controls
 
         Sub New()
             Me.DropDownStyle = ComboBoxStyle.DropDownList
+            ' Item order carries the value: the Type setter adds "Tak" (index 0, True) and "Nie"
+            ' (index 1, False).
             Me.Type = GetType(Boolean)
-            ' Item order carries the value: index 0 is True, index 1 is False.
-            Items.AddRange(New String() {"Tak", "Nie"})
         End Sub
 
         <System.ComponentModel.Browsable(False), System.ComponentModel.DefaultValue("")> Public Overrides Property Value() As Object

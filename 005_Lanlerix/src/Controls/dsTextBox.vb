@@ -732,7 +732,9 @@ Namespace Controls
 
             ElseIf Me.Text.Trim.Length > 0 Then
                 Try
+                    ' Value gives Nothing for text that does not convert to Type.
                     Value = Me.Value
+                    If Value Is Nothing Then Throw New InvalidCastException
                 Catch
                     ErrorMessage = ControlHelp.GetErrorMessageForType(Me.Type.Name)
                     prot_IsValid = False

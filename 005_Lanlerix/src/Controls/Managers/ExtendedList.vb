@@ -54,6 +54,8 @@ Public Class ExtendedList
                 End If
             Next
             'Jezeli nie odnaleziono zadnego elementu ustawiamy na Nic
+            ' A data-bound list may answer the first -1 by selecting item 0, so it is set twice.
+            _Control.SelectedIndex = -1
             _Control.SelectedIndex = -1
         End Set
     End Property

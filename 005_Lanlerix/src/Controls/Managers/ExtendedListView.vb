@@ -25,6 +25,7 @@ Public Class ExtendedListView
     Private _ColumnsType As Type()
     Private _Comparer As New ListViewComparer
     Private _SortedColumn As Integer = 1
+    Private _FilledFrom As DataTable
 
     Public Sub New(ByVal ConnectedControl As ListView, ByVal XMLFIleMapowanie As String)
         _Control = ConnectedControl
@@ -123,9 +124,11 @@ Public Class ExtendedListView
     ''' id column must therefore be first and named ID, or headers and values fall out of line.
     ''' </summary>
     Public Sub FillFromDT(ByVal dt As DataTable)
-        ' Hiding the list and suspending layout avoids a redraw for every added item.
+        ' BeginUpdate and suspending layout avoid a redraw for every added item. The list is not
+        ' hidden: under Mono a list given its columns while hidden shows no headers.
         _Control.SuspendLayout()
-        _Control.Visible = False
+        _Control.BeginUpdate()
+        _FilledFrom = dt
 
         Dim xmlmapowanie As New Lanlerix.Common.Xml.MapowanieNazw(_XmlFileMapping)
 
@@ -220,7 +223,7 @@ Public Class ExtendedListView
         Me.Autosize()
         Me.Set2Background()
 
-        _Control.Visible = True
+        _Control.EndUpdate()
         _Control.ResumeLayout()
     End Sub
 
@@ -342,14 +345,26 @@ Public Class ExtendedListView
                 ' The green mark lasts until the next sort or "unmark.all" recolours the rows.
                 If _Control.SelectedItems.Count > 0 Then _Control.SelectedItems(0).BackColor = Color.LightGreen
             Case "unmark.akt"
+                ' Back to the row's colour from Set2Background: white, then LemonChiffon.
+                If _Control.SelectedItems.Count > 0 Then _Control.SelectedItems(0).BackColor = CType(IIf(_Control.SelectedItems(0).Index Mod 2 = 0, Color.White, Color.LemonChiffon), Color)
             Case "mark.different"
+                ' Marks green every item whose text in the sorted column differs from the selected one's.
+                If _Control.SelectedItems.Count > 0 Then
+                    Dim tekst As String = _Control.SelectedItems(0).SubItems(_SortedColumn).Text
+                    For Each item As ListViewItem In _Control.Items
+                        If item.SubItems(_SortedColumn).Text <> tekst Then item.BackColor = Color.LightGreen
+                    Next
+                End If
             Case "unmark.all"
                 Me.Set2Background()
             Case "hide.akt"
                 ' Removes the item only from the list; the next FillFromDT brings it back.
                 If _Control.SelectedItems.Count > 0 Then _Control.Items.Remove(_Control.SelectedItems(0))
             Case "show.all"
+                ' Fills the list again from its last table, which brings back the hidden items.
+                If _FilledFrom IsNot Nothing Then FillFromDT(_FilledFrom)
             Case "autosize"
+                Me.Autosize()
             Case "grid"
                 _Control.GridLines = Not _Control.GridLines
                 sender.checked = Not sender.checked
@@ -387,7 +402,7 @@ Public Class ExtendedListView
                 Case "DATETIME", "DATE"
                     itext1 = CDate(itext1)
                     itext2 = CDate(itext2)
-                Case "INTEGER", "DOUBLE", "INT16", "INT32", "INT64"
+                Case "INTEGER", "DOUBLE", "DECIMAL", "INT16", "INT32", "INT64"
                     itext1 = CDbl(itext1)
                     itext2 = CDbl(itext2)
                 Case Else
