@@ -69,9 +69,15 @@ Public Class DataTests
 
     <Fact>
     Public Sub StoredProcedureIsCalledWithItsParameters()
-        ADONET.ExecuteQuery(_cn, "CREATE PROCEDURE dbo.firmy_w_miescie @miasto int AS SELECT id, nazwa FROM firmy WHERE miasto=@miasto")
-        Dim table As DataTable = ADONET.GetTableFromStoredProcedure(_cn, "firmy_w_miescie", New SqlParameter("@miasto", 2))
-        Assert.Equal("Beta", table.Rows.Cast(Of DataRow)().Single()("nazwa"))
+        ' The generated procedures declare the amount money and the date smalldatetime.
+        ADONET.ExecuteQuery(_cn, "CREATE TABLE wplaty (id int IDENTITY(1,1) PRIMARY KEY, kwota decimal(12,2), data datetime)")
+        For Each procedure As String In ADONET.GetCreateStoredProcedure(_cn, "wplaty").Split({vbNewLine & "GO" & vbNewLine}, StringSplitOptions.RemoveEmptyEntries)
+            ADONET.ExecuteQuery(_cn, procedure)
+        Next
+        ADONET.GetTableFromStoredProcedure(_cn, "wplaty_insert", New SqlParameter("@param1", 1234.55D), New SqlParameter("@param2", New Date(2009, 3, 15, 10, 30, 0)))
+        Dim row As DataRow = ADONET.GetQuery(_cn, "SELECT kwota, data FROM wplaty").Rows(0)
+        Assert.Equal(1234.55D, CDec(row("kwota")))
+        Assert.Equal(New Date(2009, 3, 15, 10, 30, 0), CDate(row("data")))
     End Sub
 
     <Fact>

@@ -105,7 +105,15 @@ namespace SqlServerStub
                             return bytes[0] != 0 ? 1L : 0L;
                         case 0x6D:
                             return length == 4 ? BitConverter.ToSingle(bytes, 0) : BitConverter.ToDouble(bytes, 0);
+                        case 0x6E:
+                            // money: the high 4-byte half first, then the low half; smallmoney: 4 bytes. Both in ten-thousandths.
+                            return (length == 4 ? BitConverter.ToInt32(bytes, 0) : ((long)BitConverter.ToInt32(bytes, 0) << 32) | BitConverter.ToUInt32(bytes, 4)) / 10000m;
                         case 0x6F:
+                            if (length == 4)
+                            {
+                                // smalldatetime: days since 1900-01-01 and minutes, 2 bytes each.
+                                return Text(Epoch.AddDays(BitConverter.ToUInt16(bytes, 0)).AddMinutes(BitConverter.ToUInt16(bytes, 2)));
+                            }
                             int days = BitConverter.ToInt32(bytes, 0);
                             return Text(Epoch.AddDays(days).AddMilliseconds(BitConverter.ToUInt32(bytes, 4) * 10.0 / 3));
                         default:
