@@ -65,4 +65,44 @@ Public Class GridTests
             Assert.Equal("Beta" & vbTab & "30" & vbTab, lines(2))
         End Using
     End Sub
+
+    ''' <summary>
+    ''' The ids of the processes whose parent is this one.
+    ''' </summary>
+    Private Shared Function Children() As List(Of Integer)
+        Dim found As New List(Of Integer)
+        For Each folder As String In Directory.GetDirectories("/proc")
+            Try
+                Dim stat As String = File.ReadAllText(Path.Combine(folder, "stat"))
+                If CInt(stat.Substring(stat.LastIndexOf(")"c) + 2).Split(" "c)(1)) = Process.GetCurrentProcess().Id Then found.Add(CInt(Path.GetFileName(folder)))
+            Catch ex As Exception
+                ' Not a process, or one that has just ended.
+            End Try
+        Next
+        Return found
+    End Function
+
+    <Fact>
+    Public Sub ExportToExcelCopiesTheTableAndStartsTheSpreadsheetProgram()
+        Dim searchPath As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", Path.Combine(SqlStandIn.Stubs(), "Excel") & Path.PathSeparator & searchPath)
+        Try
+            Using form As New Form
+                Dim grid As New dsGrid With {.Dock = DockStyle.Fill}
+                form.Controls.Add(grid)
+                form.Show()
+                grid.ColumnsFromDT(Firmy())
+                grid.Fill(Firmy())
+                Dim before As List(Of Integer) = Children()
+                Using driver As New UiDriver(Sub(f) f.Close())
+                    Command(CType(Call_(grid, "GetDetailMenu"), PopupMenu).MenuCommands, "toexcel").PerformClick()
+                    Assert.Equal({"Po uruchomieniu programu, wybierz [Wklej] w wybranym miejscu"}, driver.Messages)
+                End Using
+                Assert.Contains("nazwa" & vbTab & "kwota" & vbTab & vbNewLine & "Beta" & vbTab & "30" & vbTab, Clipboard.GetText())
+                Process.GetProcessById(Children().Except(before).Single()).Kill()
+            End Using
+        Finally
+            Environment.SetEnvironmentVariable("PATH", searchPath)
+        End Try
+    End Sub
 End Class

@@ -18,15 +18,22 @@ Public NotInheritable Class SqlStandIn
         socket.Start()
         Dim port As Integer = CType(socket.LocalEndpoint, IPEndPoint).Port
         socket.Stop()
-        Dim folder As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
-        While Not Directory.Exists(Path.Combine(folder.FullName, "stubs"))
-            folder = folder.Parent
-        End While
-        Dim dll As String = Directory.GetFiles(Path.Combine(folder.FullName, "stubs", "SqlServerStub", "bin"), "SqlServerStub.dll", SearchOption.AllDirectories).First()
+        Dim dll As String = Directory.GetFiles(Path.Combine(Stubs(), "SqlServerStub", "bin"), "SqlServerStub.dll", SearchOption.AllDirectories).First()
         _process = Process.Start(New ProcessStartInfo("dotnet", """" & dll & """ " & port) With {.UseShellExecute = False, .RedirectStandardOutput = True})
         _process.StandardOutput.ReadLine()
         Server = "127.0.0.1," & port
     End Sub
+
+    ''' <summary>
+    ''' The repository's stubs folder, found upwards from the test assembly.
+    ''' </summary>
+    Friend Shared Function Stubs() As String
+        Dim folder As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        While Not Directory.Exists(Path.Combine(folder.FullName, "stubs"))
+            folder = folder.Parent
+        End While
+        Return Path.Combine(folder.FullName, "stubs")
+    End Function
 
     ''' <summary>
     ''' A connection string to a new, empty catalogue.
