@@ -1,6 +1,6 @@
 using System;
+using System.Collections.Generic;
 using System.IO;
-using System.Security.Cryptography;
 using System.Windows.Forms;
 using CloudApiClient.FormsViews;
 using CloudApiClient.Helpers;
@@ -45,18 +45,52 @@ namespace CloudApiClient.Tests
         }
 
         [Fact]
-        public void OfflineActivationFileIsWrittenAndAForeignFileIsRejected()
+        public void OfflineActivationRequestIsWrittenAndAForeignFileIsRejected()
         {
             string folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString());
             Directory.CreateDirectory(folder);
-            var model = new ActivationModel { ApplicationName = "Kadry", VersionNumber = "1.2", HardwareIdentifier = HardwareIdHelper.Value() };
-
-            new Client("http://licensing.example:8088/api").GenerateActivationFile(model, folder);
+            string foreign = Path.Combine(folder, "activationResult.dat");
+            File.WriteAllText(foreign, "{\"Result\":1}");
+            Dictionary<string, string> parameters;
+            using (var driver = new UiDriver(form =>
+            {
+                if (form is ChooseLicenseType)
+                {
+                    UiDriver.Get<RadioButton>(form, "demoLicenseRadioButton").Checked = true;
+                    UiDriver.Click(form, "chooseLicenseTypeButton");
+                    form.Close();
+                }
+                else if (form is ActivationForm)
+                {
+                    UiDriver.Click(form, "generateOfflineActivationFileButton");
+                    UiDriver.Click(form, "readActivationFileButton");
+                    form.Close();
+                }
+                else
+                {
+                    // The folder and file dialogs, answered as a user would.
+                    var dialog = UiDriver.Get<CommonDialog>(form, "owner");
+                    if (dialog is FolderBrowserDialog)
+                    {
+                        ((FolderBrowserDialog)dialog).SelectedPath = folder;
+                        UiDriver.Click(dialog, "okButton");
+                    }
+                    else
+                    {
+                        UiDriver.Get<ComboBox>(dialog, "fileNameComboBox").Text = foreign;
+                        UiDriver.Click(dialog, "openSaveButton");
+                    }
+                }
+            }))
+            {
+                Assert.False(new LicenseManager("Kadry", "1.2.0.0").IsProgramLicensed(out parameters));
+                Assert.Equal(new[] { Consts.ActionMessage.ActivationOfflineFileSaved, Consts.ErrorMessage.IncorrectActivationFile }, driver.Messages);
+            }
 
             var written = JsonConvert.DeserializeObject<ActivationModel>(CipherHelper.Decrypt(File.ReadAllBytes(Path.Combine(folder, "activationRequest.dat"))));
-            Assert.Equal(model.HardwareIdentifier, written.HardwareIdentifier);
-            Assert.Throws<CryptographicException>(() => CipherHelper.Decrypt(System.Text.Encoding.UTF8.GetBytes("{\"Result\":1}")));
-            Assert.Throws<CryptographicException>(() => CipherHelper.Decrypt(new byte[32]));
+            Assert.Equal(HardwareIdHelper.Value(), written.HardwareIdentifier);
+            Assert.Equal("Kadry", written.ApplicationName);
+            Assert.True(written.IsTrialMode);
             Directory.Delete(folder, true);
         }
     }

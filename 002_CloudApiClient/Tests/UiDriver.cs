@@ -73,9 +73,17 @@ namespace CloudApiClient.Tests
             }
         }
 
+        /// <summary>
+        /// The value of the field of that name, declared by the owner's type or a base type.
+        /// </summary>
         public static T Get<T>(object owner, string field)
         {
-            return (T)owner.GetType().GetField(field, BindingFlags.NonPublic | BindingFlags.Public | BindingFlags.Instance).GetValue(owner);
+            var type = owner.GetType();
+            while (type.GetField(field, BindingFlags.NonPublic | BindingFlags.Public | BindingFlags.Instance) == null)
+            {
+                type = type.BaseType;
+            }
+            return (T)type.GetField(field, BindingFlags.NonPublic | BindingFlags.Public | BindingFlags.Instance).GetValue(owner);
         }
 
         public static void Click(object owner, string button)

@@ -18,7 +18,7 @@ namespace CloudApiClient.Helpers
 
         public static string ConvertSecondsToDifferentUnits(int seconds)
         {
-            if (seconds >= 86400 && seconds % 86400 == 0) return (seconds / 86400) + " dni";
+            if (seconds >= 86400 && seconds % 86400 == 0) return seconds == 86400 ? "1 dzień" : (seconds / 86400) + " dni";
             if (seconds >= 3600 && seconds % 3600 == 0) return (seconds / 3600) + " godz.";
             if (seconds >= 60 && seconds % 60 == 0) return (seconds / 60) + " min";
             return seconds + " s";
