@@ -71,10 +71,11 @@ Public Class GridTests
     ''' </summary>
     Private Shared Function Children() As List(Of Integer)
         Dim found As New List(Of Integer)
+        Dim self As Integer = Process.GetCurrentProcess().Id
         For Each folder As String In Directory.GetDirectories("/proc")
             Try
                 Dim stat As String = File.ReadAllText(Path.Combine(folder, "stat"))
-                If CInt(stat.Substring(stat.LastIndexOf(")"c) + 2).Split(" "c)(1)) = Process.GetCurrentProcess().Id Then found.Add(CInt(Path.GetFileName(folder)))
+                If CInt(stat.Substring(stat.LastIndexOf(")"c) + 2).Split(" "c)(1)) = self Then found.Add(CInt(Path.GetFileName(folder)))
             Catch ex As Exception
                 ' Not a process, or one that has just ended.
             End Try
