@@ -26,6 +26,10 @@ Public Class ControlTests
         Assert.Equal("Nieprawidłowa ilość minut!", Checked(box, "8,5"))
         Assert.Equal("Nieprawidłowa ilość minut!", Checked(box, "8,75"))
         Assert.Equal("", Checked(box, "8,30"))
+        Assert.Equal("Nieprawidłowa ilość minut!", Checked(box, "8,"))
+
+        ' Autocomplete with no items leaves the typed text alone.
+        Assert.Equal("", Checked(New dsTextBox With {.AutoComplete = True}, "a"))
 
         ' A malformed entry gets the type message and stays as typed when the box is left.
         box = New dsTextBox With {.Type = GetType(Date)}
@@ -54,6 +58,23 @@ Public Class ControlTests
         Assert.Equal("Warszawa", combo.Text)
         Assert.Equal("14", combo.Value)
         Assert.Equal("14", combo.DbStringValue)
+        ' A box that has never left edit mode keeps its style and takes a value like a list.
+        combo.EditMode = True
+        Assert.Equal(ComboBoxStyle.DropDownList, combo.DropDownStyle)
+        combo.Value = "12"
+        Assert.Equal("Kraków", combo.Text)
+        combo.EditMode = False
+        combo.EditMode = False
+        combo.EditMode = True
+        Assert.Equal(ComboBoxStyle.DropDownList, combo.DropDownStyle)
+
+        Dim flag As New dsComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Type = GetType(Boolean)}
+        flag.Value = "Nie"
+        Assert.Equal("Nie", flag.Text)
+        Dim number As New dsComboBox With {.DropDownStyle = ComboBoxStyle.DropDown, .Type = GetType(Integer), .Text = "abc"}
+        number.Validate()
+        Assert.Equal("To nie jest liczba całkowita!", number.ErrorMessage)
+        Assert.False(number.IsValid)
 
         Dim yesNo As New dsComboBoxBool
         Assert.Equal({"Tak", "Nie"}, yesNo.Items.Cast(Of String)())
@@ -70,8 +91,9 @@ Public Class ControlTests
         Assert.True(Validate.ValidateString(Validate.iValidate.enValidateMode.vmDate, True, "15-03-2005", message))
         Assert.False(Validate.ValidateString(Validate.iValidate.enValidateMode.vmDate, True, "2005-03-15", message))
         Assert.Equal("To nie jest data (prawidłowy format 'dd-mm-rrrr')", message)
-        Assert.False(Validate.ValidateString(Validate.iValidate.enValidateMode.vmDate, False, "15-03-2011", message))
-        Assert.Equal("Data po 2010 roku", message)
+        Assert.True(Validate.ValidateString(Validate.iValidate.enValidateMode.vmDate, False, "15-12-2026", message))
+        Assert.False(Validate.ValidateString(Validate.iValidate.enValidateMode.vmDate, False, "15-03-2080", message))
+        Assert.Equal("Data po 2079 roku", message)
         Assert.False(Validate.ValidateString(Validate.iValidate.enValidateMode.vmText, True, "  ", message))
         Assert.Equal("Wymagane jest wypełnienie tego pola.", message)
         Assert.False(Validate.ValidateKeyChar(Validate.iValidate.enValidateMode.vmNumber, "a"c, message))
@@ -136,5 +158,9 @@ Public Class ControlTests
         Dim pixel As Color = grey.GetPixel(8, 8)
         Assert.Equal(pixel.R, pixel.G)
         Assert.Equal(pixel.G, pixel.B)
+
+        ' The negative turns red into cyan in place.
+        Assert.True(CBool(GetType(ImageEffect).GetMethod("negative", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(New ImageEffect, New Object() {second})))
+        Assert.Equal(Color.Cyan.ToArgb, second.GetPixel(8, 8).ToArgb)
     End Sub
 End Class

@@ -24,12 +24,21 @@ Public Class DataTests
         Assert.Equal(True, table.Rows(0)("aktywna"))
         Assert.True(ADONET.IsRecord(_cn, "SELECT * FROM firmy WHERE miasto=2"))
         Assert.False(ADONET.IsRecord(_cn, "SELECT * FROM firmy WHERE miasto=9"))
-        Using reader As SqlDataReader = ADONET.GetQueryDR(_cn, "SELECT COUNT(*) AS ile FROM firmy")
-            Assert.True(reader.Read())
-            Assert.Equal(2L, CLng(reader(0)))
-        End Using
+        ' Closing a reader gives its connection back, so one connection serves both.
+        For i As Integer = 1 To 2
+            Using reader As SqlDataReader = ADONET.GetQueryDR(_cn & ";Max Pool Size=1;Connect Timeout=3", "SELECT COUNT(*) AS ile FROM firmy")
+                Assert.True(reader.Read())
+                Assert.Equal(2L, CLng(reader(0)))
+            End Using
+        Next
         Assert.Equal(3L, ADONET.ExecuteInsertQuery(_cn, "INSERT INTO firmy (nazwa) VALUES ('Gamma')", "firmy"))
         Assert.Equal(0, ADONET.ExecuteQuery(_cn, "INSERT INTO brak VALUES (1)", True))
+        ' The error message names the connection, but not its password.
+        Using driver As New UiDriver(Sub(f) f.Close())
+            ADONET.ExecuteQuery(_cn, "INSERT INTO brak VALUES (1)")
+            Assert.Contains("CN:", driver.Messages.Single())
+            Assert.DoesNotContain("haslo", driver.Messages.Single())
+        End Using
         Assert.Empty(ADONET.GetQuery(_cn, "SELECT * FROM brak", True).Rows)
     End Sub
 
@@ -47,6 +56,32 @@ Public Class DataTests
         Assert.Equal(-1L, id)
         Assert.False(ADONET.IsRecord(_cn, "SELECT * FROM firmy WHERE id=3"))
 
+        ' A copy of a row gets its own new id, not the id of the row it copies.
+        Dim alfa As DataRow = ADONET.GetQuery(_cn, "SELECT * FROM firmy WHERE id=1").Rows(0)
+        Assert.True(ADONET.UpdateRow(_cn, "firmy", alfa, ADONET.UpdateRowType.Add, id))
+        Assert.Equal(CLng(ADONET.GetQuery(_cn, "SELECT MAX(id) FROM firmy").Rows(0)(0)), id)
+        Assert.NotEqual(1L, id)
+        ' An insert that fails is reported and gives False.
+        Using driver As New UiDriver(Sub(f) f.Close())
+            Assert.False(ADONET.UpdateRow(_cn, "brak", alfa, ADONET.UpdateRowType.Add, id))
+            Assert.Single(driver.Messages)
+        End Using
+
+        ' A fraction is written with a dot whatever the culture.
+        ADONET.ExecuteQuery(_cn, "CREATE TABLE pomiary (id int IDENTITY(1,1) PRIMARY KEY, wartosc float)")
+        Dim pomiar As DataRow = ADONET.GetQuery(_cn, "SELECT * FROM pomiary").NewRow()
+        pomiar("wartosc") = 1.5
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pl-PL")
+        Try
+            Using New UiDriver(Sub(f) f.Close())
+                Assert.True(ADONET.UpdateRow(_cn, "pomiary", pomiar, ADONET.UpdateRowType.Add, id))
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+        Assert.Equal(1.5, CDbl(ADONET.GetQuery(_cn, "SELECT wartosc FROM pomiary").Rows(0)(0)))
+
         Dim builder As New ADONET.SqlBuilder
         Assert.Equal("DELETE FROM firmy WHERE id=7", builder.GetDeleteSql("firmy", 7))
         Assert.Equal("INSERT INTO firmy (nazwa,miasto,obrot,aktywna) VALUES ('Delta 2',1,100.50,1)", builder.GetInsertSql("firmy", row))
@@ -54,6 +89,7 @@ Public Class DataTests
         Dim script As String = ADONET.GetCreateStoredProcedure(_cn, "firmy")
         Assert.Contains("INSERT INTO firmy", script)
         Assert.Contains("GO", script)
+        Assert.Contains("@param4 bit", script)
     End Sub
 
     <Fact>
@@ -106,6 +142,19 @@ Public Class DataTests
 
     <Fact>
     Public Sub TextBoxManagerAddsEditsAndDeletesARecord()
+        ' Fields in a container within a container are found too: the empty required one fails.
+        Dim nested As New dsTextBox With {.Required = True}
+        Dim group As New GroupBox
+        group.Controls.Add(nested)
+        Dim outer As New Panel
+        outer.Controls.Add(group)
+        Using form As New Form
+            form.Controls.Add(outer)
+            Dim found As New dsTextBoxManager
+            found.AddControls(form)
+            Assert.True(found.Validate())
+        End Using
+
         Dim nazwa As New dsTextBox With {.DbFieldName = "nazwa", .Required = True}
         Dim obrot As New dsTextBox With {.DbFieldName = "obrot", .Type = GetType(Decimal)}
         Dim manager As New dsTextBoxManager With {
@@ -131,6 +180,13 @@ Public Class DataTests
         manager.CommandClick(Stale.CommandType.Refresh, "", cancel)
         Assert.Equal("Omega", nazwa.Text)
         Assert.Equal(8D, CDec(ADONET.GetQuery(_cn, "SELECT obrot FROM firmy WHERE id=3").Rows(0)(0)))
+
+        ' Text from a parameter keeps its letter case.
+        manager.ParameterCollection.Add("@NOWA", SqlDbType.NVarChar).Value = "Omega bis"
+        manager.SqlUpdate = "UPDATE firmy SET nazwa=@NOWA WHERE id=@ID "
+        manager.CommandClick(Stale.CommandType.Edit, "", cancel)
+        manager.CommandClick(Stale.CommandType.Save, "", cancel)
+        Assert.Equal("Omega bis", ADONET.GetQuery(_cn, "SELECT nazwa FROM firmy WHERE id=3").Rows(0)(0))
 
         Using New UiDriver(Sub(f) f.Close()) With {.Answer = DialogResult.Yes}
             manager.CommandClick(Stale.CommandType.Delete, "", cancel)

@@ -44,6 +44,8 @@ Public Class GridTests
             Call_(grid, "picHeader_MouseMove", header, New MouseEventArgs(MouseButtons.None, 0, x, 5, 0))
             Call_(grid, "picHeader_MouseUp", header, New MouseEventArgs(MouseButtons.Left, 1, x, 5, 0))
             Assert.Equal({"2", "3", "1"}, Enumerable.Range(0, 3).Select(Function(i) grid.Items(i).Key))
+            ' The insert row selected has no key to keep across the sort.
+            grid.SelectedItemIndex = -2
             Call_(grid, "picHeader_MouseUp", header, New MouseEventArgs(MouseButtons.Left, 1, x, 5, 0))
             Assert.Equal("1", grid.Items(0).Key)
 
@@ -52,6 +54,9 @@ Public Class GridTests
             Assert.Equal("2", grid.SelectedItem.Key)
 
             Dim menu As PopupMenu = CType(Call_(grid, "GetDetailMenu"), PopupMenu)
+            ' With no row selected, marking the current row does nothing.
+            grid.SelectedItemIndex = -1
+            Command(menu.MenuCommands, "mark.current").PerformClick()
             grid.SelectedItemIndex = 0
             Using driver As New UiDriver(Sub(f) f.Close())
                 Command(menu.MenuCommands, "mark.same").PerformClick()

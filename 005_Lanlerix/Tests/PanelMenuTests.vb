@@ -30,17 +30,28 @@ Public Class PanelMenuTests
             Assert.True(first.IsExpanded)
             Assert.Equal(120, first.Height)
             Assert.Equal(top, second.Top)
+
+            ' An animated collapse tells when it is done, as the instant one does.
+            Dim collapsed As Boolean
+            AddHandler first.XpanelCollapsed, Sub(x) collapsed = True
+            first.Animated = True
+            first.Collapse()
+            UiDriver.WaitFor(Function() collapsed)
+            Assert.Equal(first.CaptionHeight, first.Height)
         End Using
     End Sub
 
     <Fact>
     Public Sub CommandPanelIsFilledFromXmlAndRaisesCommandClick()
         Dim path As String = Plik("panel.xml",
-            "<sections><section name=""Kadry""><comment>Kadry i płace</comment><item key=""Pracownicy"" value=""pracownicy"" /><item key=""Listy płac"" value=""listy"" /></section></sections>")
+            "<sections><section name=""Kadry""><comment>Kadry i płace</comment><item key=""Pracownicy"" value=""pracownicy"" /><item key=""Listy płac"" value=""listy"" /><item key=""Pomoc"" value=""help"" /></section></sections>")
         Dim panel As New XPanelCommand
         Dim manager As New XPanelCommandManager
         manager.PanelShowSection(panel, path, "Kadry")
-        Assert.Equal(2, panel.Commands.Count)
+        Assert.Equal(3, panel.Commands.Count)
+        ' A value starting with H takes image 2.
+        Assert.Equal({0, 0, 2}, Enumerable.Range(0, 3).Select(Function(i) panel.Commands(i).ImageIndex))
+        Assert.Equal("Pracownicy", panel.Commands(5).Text)
         Assert.Equal("Kadry i płace", panel.CaptionText)
         Assert.Equal(4, panel.ImageList.Images.Count)
 
@@ -49,6 +60,13 @@ Public Class PanelMenuTests
         panel.GetType().GetMethod("ProcessClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(panel, New Object() {1})
         Assert.Equal("listy", clicked)
         Assert.Equal("Listy płac", panel.CurrentName)
+
+        ' A click below the last row runs no command.
+        clicked = Nothing
+        Dim below As Integer = panel.CaptionHeight + 4 + 3 * 22 + 5
+        GetType(XPanelCommand).GetMethod("OnMouseMove", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(panel, New Object() {New MouseEventArgs(MouseButtons.None, 0, 30, below, 0)})
+        GetType(XPanelCommand).GetMethod("OnMouseUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(panel, New Object() {New MouseEventArgs(MouseButtons.Left, 1, 30, below, 0)})
+        Assert.Null(clicked)
 
         manager.PanelShowSection(panel, path, "Brak")
         Assert.Equal(0, panel.Commands.Count)

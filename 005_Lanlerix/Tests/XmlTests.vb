@@ -19,6 +19,7 @@ Public Class XmlTests
         Assert.Equal("Zielony", table.Rows(1)("name"))
         Assert.Equal("Czerwony", d.GetName("kolory", "1"))
         Assert.Equal(2, d.GetId("kolory", "Ziel"))
+        Assert.Equal(-1, d.GetId("kolory", "Fiolet"))
         Assert.Equal("CASE kolor WHEN 1 THEN 'Czerwony' WHEN 2 THEN 'Zielony'  END", d.GetCaseString("kolory", "kolor"))
         Assert.True(d.AddName("kolory", "Niebieski"))
 

@@ -125,15 +125,21 @@ Public Class dsPanel
             ' show white.
             e.Graphics.Clear(Color.White)
             ' The fill comes before the border so the border is drawn on top of it.
-            FillRoundedRectangle(e.Graphics, New SolidBrush(Me.BackColor), rTmp, 8)
+            Using fill As New SolidBrush(Me.BackColor)
+                FillRoundedRectangle(e.Graphics, fill, rTmp, 8)
+            End Using
         End If
 
         If Me.DrawBorder Then
-            DrawRoundedRectangle(e.Graphics, New Pen(Me.BorderColor), rTmp, 8)
+            Using border As New Pen(Me.BorderColor)
+                DrawRoundedRectangle(e.Graphics, border, rTmp, 8)
+            End Using
         End If
 
         ' The caption starts at x 10, the same as the underline, and sits above it at y 4.
-        e.Graphics.DrawString(Me.Caption, New Font(Me.Font, FontStyle.Bold), New SolidBrush(clr), x1, 4)
+        Using bold As New Font(Me.Font, FontStyle.Bold), text As New SolidBrush(clr)
+            e.Graphics.DrawString(Me.Caption, bold, text, x1, 4)
+        End Using
         ' The width is measured with the regular font and scaled by 1.5, so a caption 60 pixels
         ' wide gives a 90 pixel underline.
         LineWidth = CInt(e.Graphics.MeasureString(Me.Caption, Me.Font).Width * 1.5)
@@ -148,9 +154,13 @@ Public Class dsPanel
         ' LineWidth is at least 100, so the gradient rectangle never has zero width, which
         ' LinearGradientBrush rejects. The gradient runs from BorderColor on the left to BackColor
         ' on the right, so the line fades into the background.
-        b = New Pen(New System.Drawing.Drawing2D.LinearGradientBrush(recBorder, Me.BorderColor, Me.BackColor, System.Drawing.Drawing2D.LinearGradientMode.Horizontal))
-
-        e.Graphics.DrawLine(b, recBorder.X, recBorder.Y, recBorder.Right, recBorder.Top)
+        Using gradient As New System.Drawing.Drawing2D.LinearGradientBrush(recBorder, Me.BorderColor, Me.BackColor, System.Drawing.Drawing2D.LinearGradientMode.Horizontal)
+            b = New Pen(gradient)
+            e.Graphics.DrawLine(b, recBorder.X, recBorder.Y, recBorder.Right, recBorder.Top)
+            b.Dispose()
+        End Using
+        ' Paint handlers draw over the panel.
+        MyBase.OnPaint(e)
     End Sub
 
 #End Region
@@ -158,13 +168,15 @@ Public Class dsPanel
 #Region " Private Methods "
 
     Private Sub DrawRoundedRectangle(ByVal G As Graphics, ByVal P As Pen, ByVal R As Rectangle, ByVal RoundWidth As Integer)
-        Dim PathBorder As System.Drawing.Drawing2D.GraphicsPath = GetPathRoundedRectangle(R, RoundWidth)
-        G.DrawPath(P, PathBorder)
+        Using PathBorder As System.Drawing.Drawing2D.GraphicsPath = GetPathRoundedRectangle(R, RoundWidth)
+            G.DrawPath(P, PathBorder)
+        End Using
     End Sub
 
     Private Sub FillRoundedRectangle(ByVal G As Graphics, ByVal B As Brush, ByVal R As Rectangle, ByVal RoundWidth As Integer)
-        Dim PathBorder As System.Drawing.Drawing2D.GraphicsPath = GetPathRoundedRectangle(R, RoundWidth)
-        G.FillPath(B, PathBorder)
+        Using PathBorder As System.Drawing.Drawing2D.GraphicsPath = GetPathRoundedRectangle(R, RoundWidth)
+            G.FillPath(B, PathBorder)
+        End Using
     End Sub
 
     Private Sub DrawZakladka(ByVal G As Graphics, ByVal P As Pen, ByVal R As Rectangle, ByVal R1 As Rectangle, ByVal RoundWidth As Integer)
@@ -233,6 +245,7 @@ Public Class dsPanel
 #Region " Events "
 
     Protected Overrides Sub OnResize(ByVal eventargs As System.EventArgs)
+        MyBase.OnResize(eventargs)
         ' The rounded outline and the underline limit depend on the size, so a resize forces a
         ' repaint.
         Me.Invalidate()

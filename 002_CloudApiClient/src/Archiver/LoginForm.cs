@@ -77,10 +77,10 @@ namespace Archiver
 
         LoginActivationResultModel LoginByActivation(LoginActivationModel model)
         {
-            var client = new Client("http://api.example:8088/api") { ApiKey = "YOUR_API_KEY" };
+            var client = new Client("https://api.example:8088/api") { ApiKey = "YOUR_API_KEY" };
 
             var resultModel = new LoginActivationResultModel();
-            var handler = new System.Threading.EventWaitHandle(false, System.Threading.EventResetMode.ManualReset);
+            using var handler = new System.Threading.EventWaitHandle(false, System.Threading.EventResetMode.ManualReset);
             client.LoginByActivation(model, (result, response) =>
             {
                 resultModel.ActivationCode = result.ActivationCode;

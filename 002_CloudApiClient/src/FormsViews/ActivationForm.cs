@@ -236,7 +236,7 @@ namespace CloudApiClient.FormsViews
 
                 // The event starts unsignalled and is manual-reset, so exactly one Set from either
                 // callback releases the wait.
-                var handler = new EventWaitHandle(false, EventResetMode.ManualReset);
+                using var handler = new EventWaitHandle(false, EventResetMode.ManualReset);
                 Client.ActivateWorkstation(activationModel,
                     (result, response) =>
                         {
@@ -301,7 +301,7 @@ namespace CloudApiClient.FormsViews
                     HardwareIdentifier = HardwareIdHelper.Value(),
                 };
 
-                var handler = new EventWaitHandle(false, EventResetMode.ManualReset);
+                using var handler = new EventWaitHandle(false, EventResetMode.ManualReset);
                 Client.ActivateWorkstationWithNewCompany(activationModel,
                     (result, response) =>
                         {
@@ -401,6 +401,7 @@ namespace CloudApiClient.FormsViews
 
                     var buffer = new Byte[16 * 1024];
 
+                    using (stream)
                     using (var output = new MemoryStream())
                     {
                         int bytesRead;

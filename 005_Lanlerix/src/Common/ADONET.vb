@@ -57,7 +57,7 @@ Public Class ADONET
                 S = "Błąd: (" & ex.Number & ") " & ex.Message & vbNewLine & vbNewLine
                 S &= "Sql source:" & vbNewLine & SqlQuery & vbNewLine
                 S &= vbNewLine & "w: ExecuteQuery" & vbNewLine & vbNewLine
-                S &= "CN:" & ConnectionString & vbNewLine
+                S &= "CN:" & BezHasla(ConnectionString) & vbNewLine
 
                 MsgBox(S, MsgBoxStyle.Exclamation, "ADO.NET")
             End If
@@ -67,7 +67,7 @@ Public Class ADONET
                 S = "Błąd: " & ex.Message & vbNewLine & vbNewLine
                 S &= "Sql source:" & vbNewLine & SqlQuery & vbNewLine
                 S &= vbNewLine & "w: ExecuteQuery" & vbNewLine & vbNewLine
-                S &= "CN:" & ConnectionString & vbNewLine
+                S &= "CN:" & BezHasla(ConnectionString) & vbNewLine
 
                 MsgBox(S, MsgBoxStyle.Exclamation, "ADO.NET")
             End If
@@ -98,7 +98,7 @@ Public Class ADONET
                 S = "Błąd: (" & ex.Number & ") " & ex.Message & vbNewLine & vbNewLine
                 S &= "Sql source:" & vbNewLine & Query & vbNewLine
                 S &= vbNewLine & "w: GetQuery" & vbNewLine & vbNewLine
-                S &= "CN:" & ConnectionString & vbNewLine
+                S &= "CN:" & BezHasla(ConnectionString) & vbNewLine
 
                 MsgBox(S, MsgBoxStyle.Exclamation, TitleMSg)
             End If
@@ -107,7 +107,7 @@ Public Class ADONET
                 S = "Błąd: " & ex.Message & vbNewLine & vbNewLine
                 S &= "Sql source:" & vbNewLine & Query & vbNewLine
                 S &= vbNewLine & "w: GetQuery"
-                S &= "CN:" & ConnectionString & vbNewLine
+                S &= "CN:" & BezHasla(ConnectionString) & vbNewLine
 
                 MsgBox(S, MsgBoxStyle.Exclamation, TitleMSg)
             End If
@@ -124,21 +124,22 @@ Public Class ADONET
     Public Shared Function ExecuteInsertQuery(ByVal ConnectionString As String, ByVal SqlQuery As String, ByVal TableName As String) As Long
         SqlQuery &= vbCrLf & "SELECT SCOPE_IDENTITY() AS ID"
 
-        Dim CN As New SqlConnection(ConnectionString)
-        CN.Open()
+        Using CN As New SqlConnection(ConnectionString)
+            CN.Open()
 
-        Dim CMD As New SqlCommand(SqlQuery, CN)
-        Dim DR As SqlDataReader = CMD.ExecuteReader()
-        DR.Read()
+            Dim CMD As New SqlCommand(SqlQuery, CN)
+            Dim DR As SqlDataReader = CMD.ExecuteReader()
+            DR.Read()
 
-        Dim ID As Long = DR.GetValue(0)
+            Dim ID As Long = DR.GetValue(0)
 
-        DR.Close()
-        CMD.Dispose()
-        CN.Close()
-        CN.Dispose()
+            DR.Close()
+            CMD.Dispose()
+            CN.Close()
+            CN.Dispose()
 
-        Return ID
+            Return ID
+        End Using
     End Function
 
     ''' <summary>
@@ -156,28 +157,29 @@ Public Class ADONET
     End Function
 
     Public Shared Function GetTableFromStoredProcedure(ByVal ConnectionString As String, ByVal spName As String, ByVal ParamArray Parameters As SqlParameter()) As DataTable
-        Dim cn As New SqlConnection(ConnectionString)
-        Dim cmd As New SqlCommand(spName, cn)
-        Dim da As New SqlDataAdapter(cmd)
-        Dim dt As New DataTable
+        Using cn As New SqlConnection(ConnectionString)
+            Dim cmd As New SqlCommand(spName, cn)
+            Dim da As New SqlDataAdapter(cmd)
+            Dim dt As New DataTable
 
-        With cmd
-            .CommandType = CommandType.StoredProcedure
-            .Connection.Open()
+            With cmd
+                .CommandType = CommandType.StoredProcedure
+                .Connection.Open()
 
-            SqlCommandBuilder.DeriveParameters(cmd)
+                SqlCommandBuilder.DeriveParameters(cmd)
 
-            For i As Integer = 0 To Parameters.Length - 1
-                .Parameters(Parameters(i).ParameterName).Value = Parameters(i).Value
-            Next
+                For i As Integer = 0 To Parameters.Length - 1
+                    .Parameters(Parameters(i).ParameterName).Value = Parameters(i).Value
+                Next
 
-        End With
-        da.Fill(dt)
-        da.Dispose()
-        cmd.Dispose()
-        cmd = Nothing
-        cn.Close()
-        Return dt
+            End With
+            da.Fill(dt)
+            da.Dispose()
+            cmd.Dispose()
+            cmd = Nothing
+            cn.Close()
+            Return dt
+        End Using
     End Function
 
     Public Shared Function UpdateRow(ByVal ConnectionString As String, ByVal ViewName As String, ByVal dr As DataRow, ByVal Command As UpdateRowType, ByRef ID As Long) As Boolean
@@ -201,8 +203,10 @@ Public Class ADONET
         End Select
         ile = ExecuteQuery(ConnectionString, SQLCommand)
 
-        If Command = UpdateRowType.Add Then
-            Dim sql_find As String = SqlBuilder.GetFindSql(TableName, dr)
+        ' Only an inserted row has an ID to look up; of the rows with its values, the newest is the one
+        ' just inserted.
+        If Command = UpdateRowType.Add AndAlso ile = 1 Then
+            Dim sql_find As String = SqlBuilder.GetFindSql(TableName, dr) & " ORDER BY id DESC"
             Dim dt_find As DataTable = GetQuery(ConnectionString, sql_find)
             ID = dt_find.Rows(0)(0)
             dt_find.Dispose()
@@ -243,7 +247,8 @@ Public Class ADONET
 
         CMD.Connection.Open()
 
-        Dim DR As SqlDataReader = CMD.ExecuteReader
+        ' Closing the reader closes the connection too.
+        Dim DR As SqlDataReader = CMD.ExecuteReader(CommandBehavior.CloseConnection)
 
         Return DR
     End Function
@@ -274,6 +279,15 @@ Public Class ADONET
 #End Region
 
 #Region "Komunikaty"
+
+    ''' <summary>
+    ''' The connection string as error messages show it: without its password.
+    ''' </summary>
+    Private Shared Function BezHasla(ByVal ConnectionString As String) As String
+        Dim Builder As New SqlConnectionStringBuilder(ConnectionString)
+        Builder.Remove("Password")
+        Return Builder.ConnectionString
+    End Function
 
     Private Shared Sub DbError(ByVal Msg As String, ByVal Source As String)
         Utility.ShowError(Msg, Source, "Lanlerix")
@@ -513,6 +527,9 @@ Public Class ADONET
                 Else
                     Value = Formating.ToDBNumeric(CDec(Value))
                 End If
+            ElseIf (Type Is GetType(Double) OrElse Type Is GetType(Single)) AndAlso Value <> "" Then
+                ' The text comes in the current culture, perhaps with a decimal comma.
+                Value = DBFormatNumber(Value)
             ElseIf Value = "" Then
                 Value = "null"
             End If
@@ -597,6 +614,18 @@ Public Class ADONET
                 Return "money"
             ElseIf typ = "DATETIME" Then
                 Return "smalldatetime"
+            ElseIf typ = "BOOLEAN" Then
+                Return "bit"
+            ElseIf typ = "INT64" Then
+                Return "bigint"
+            ElseIf typ = "INT16" Then
+                Return "smallint"
+            ElseIf typ = "BYTE" Then
+                Return "tinyint"
+            ElseIf typ = "DOUBLE" Then
+                Return "float"
+            ElseIf typ = "SINGLE" Then
+                Return "real"
             Else
                 Return SystemType
             End If

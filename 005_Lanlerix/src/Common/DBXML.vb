@@ -52,24 +52,26 @@ Public Class DBXML
         If DS Is Nothing Then
             Exit Sub
         End If
-        Dim fs As New System.IO.FileStream(OutputFileName, IO.FileMode.Create)
-        ' The file is written as UTF-16.
-        Dim xw As New XmlTextWriter(fs, Text.Encoding.Unicode)
-        ' WriteSchema stores column types in the file, so ReadXml rebuilds typed columns instead
-        ' of treating every value as a string.
-        DS.WriteXml(xw, XmlWriteMode.WriteSchema)
-        xw.Close()
+        Using fs As New System.IO.FileStream(OutputFileName, IO.FileMode.Create)
+            ' The file is written as UTF-16.
+            Dim xw As New XmlTextWriter(fs, Text.Encoding.Unicode)
+            ' WriteSchema stores column types in the file, so ReadXml rebuilds typed columns instead
+            ' of treating every value as a string.
+            DS.WriteXml(xw, XmlWriteMode.WriteSchema)
+            xw.Close()
+        End Using
     End Sub
     Private Sub ReadDsFromXmlFile(ByRef DS As DataSet, ByVal InputFileName As String)
         If DS Is Nothing Then
             Exit Sub
         End If
-        Dim fs As New System.IO.FileStream(InputFileName, IO.FileMode.Open)
-        Dim xr As New XmlTextReader(fs)
-        ' With no resolver, the reader does not fetch external resources referenced by the file.
-        xr.XmlResolver = Nothing
-        DS.ReadXml(xr)
-        xr.Close()
+        Using fs As New System.IO.FileStream(InputFileName, IO.FileMode.Open)
+            Dim xr As New XmlTextReader(fs)
+            ' With no resolver, the reader does not fetch external resources referenced by the file.
+            xr.XmlResolver = Nothing
+            DS.ReadXml(xr)
+            xr.Close()
+        End Using
     End Sub
     Private Sub DsToDatabase(ByVal ConnectionString As String, ByVal Ds As DataSet)
         ' Holds "old:new" employee id pairs for rows renumbered during this load. Only the

@@ -7,15 +7,16 @@ Public Class Registry
     ''' LocalMachine.
     ''' </summary>
     Public Shared Function GetLocalMachineKeyValue(ByVal SectionName As String, ByVal KeyName As String, ByVal DefaultValue As String) As Object
-        Dim RegKey As RegistryKey = ticRegistry.LocalMachine.OpenSubKey(SectionName)
-        If RegKey Is Nothing Then
-            'Rejestr nie istnieje
-            ticRegistry.LocalMachine.CreateSubKey(SectionName)
-            Return DefaultValue
-        Else
-            ' DefaultValue also comes back when the section exists but KeyName is absent.
-            Return RegKey.GetValue(KeyName, DefaultValue)
-        End If
+        Using RegKey As RegistryKey = ticRegistry.LocalMachine.OpenSubKey(SectionName)
+            If RegKey Is Nothing Then
+                'Rejestr nie istnieje
+                ticRegistry.LocalMachine.CreateSubKey(SectionName).Close()
+                Return DefaultValue
+            Else
+                ' DefaultValue also comes back when the section exists but KeyName is absent.
+                Return RegKey.GetValue(KeyName, DefaultValue)
+            End If
+        End Using
     End Function
     Public Shared Sub SetLocalMachineKeyValue(ByVal SectionName As String, ByVal KeyName As String, ByVal Value As String)
         'SectionName -> To Dokad zapiszemy np "Software\ticketosModzer"
@@ -24,13 +25,14 @@ Public Class Registry
         Dim RegKey As RegistryKey = ticRegistry.LocalMachine.OpenSubKey(SectionName, True)
         If RegKey Is Nothing Then
             'Rejestr nie istnieje
-            ticRegistry.LocalMachine.CreateSubKey(SectionName)
+            ticRegistry.LocalMachine.CreateSubKey(SectionName).Close()
             ' Opened again with write access because the key returned by CreateSubKey is not kept.
             RegKey = ticRegistry.LocalMachine.OpenSubKey(SectionName, True)
             RegKey.SetValue(KeyName, Value)
         Else
             RegKey.SetValue(KeyName, Value)
         End If
+        RegKey.Close()
     End Sub
 End Class
 End Namespace

@@ -43,8 +43,11 @@ Public Class ImageEffect
 
         ' The grey copy is drawn first and offset, so the original covers it. The shadow shows
         ' only past the edges and through transparent pixels.
-        g.DrawImage(Me.GreyScale(img, Shadow), OffSet, OffSet)
+        Using grey As Image = Me.GreyScale(img, Shadow)
+            g.DrawImage(grey, OffSet, OffSet)
+        End Using
         g.DrawImage(img, 0, 0)
+        g.Dispose()
 
         Return bmp
 
@@ -86,6 +89,8 @@ Public Class ImageEffect
 
         ia.SetColorMatrix(cm, ColorMatrixFlag.Default, ColorAdjustType.Bitmap)
         g.DrawImage(img, New Rectangle(0, 0, img.Width, img.Height), 0, 0, img.Width, img.Height, GraphicsUnit.Pixel, ia)
+        g.Dispose()
+        ia.Dispose()
         Return bmp
     End Function
 
@@ -140,11 +145,12 @@ Public Class ImageEffect
     Friend Function negative(ByVal img As Image) As Boolean
 
         Dim colorMatfloati As ColorMatrix
+        ' Each channel becomes 1 minus itself: -1 times the channel plus 1 from the last row.
         Dim ptsArray()() As Single = {New Single() {-1, 0, 0, 0, 0}, _
             New Single() {0, -1, 0, 0, 0}, _
             New Single() {0, 0, -1, 0, 0}, _
             New Single() {0, 0, 0, 1, 0}, _
-            New Single() {0, 0, 0, 0, 1}}
+            New Single() {1, 1, 1, 0, 1}}
 
         colorMatfloati = New ColorMatrix(ptsArray)
         Return draw_adjusted_image(img, colorMatfloati)
@@ -170,6 +176,7 @@ Public Class ImageEffect
             gr_dest.DrawImage(bm_source, r, 0, 0, img.Width, img.Height, GraphicsUnit.Pixel, image_attributes)
 
             gr_dest.Dispose()
+            bm_source.Dispose()
 
             Return True  ' success
         Catch

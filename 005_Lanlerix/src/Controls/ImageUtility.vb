@@ -21,6 +21,7 @@ Public Class ImageUtility
         Dim R As New Rectangle(ImageIndex * Width, 0, Width, P)
 
         G.DrawImage(Img, 0, 0, R, GraphicsUnit.Pixel)
+        G.Dispose()
 
         Return BMP
     End Function
@@ -34,9 +35,8 @@ Public Class ImageUtility
 
     Public Function GetImageListFromImages(ByVal Img As Image, ByVal TransparentColor As Color, ByVal Width As Integer) As ImageList
         Dim H As Integer = Img.Height
-        ' Here / gives a Double that is rounded to nearest, ties to even, when stored. For
-        ' example, width 100 with Width 16 gives 6, and width 120 gives 8.
-        Dim Count As Integer = Img.Width / Width
+        ' Only whole frames count: width 100 with Width 16 gives 6, and width 120 gives 7.
+        Dim Count As Integer = Img.Width \ Width
         Dim i As Integer
 
         Dim ImgL As New ImageList
@@ -48,6 +48,7 @@ Public Class ImageUtility
             Dim R As New Rectangle(i * Width, 0, Width, H)
 
             G.DrawImage(Img, 0, 0, R, GraphicsUnit.Pixel)
+            G.Dispose()
             ImgL.Images.Add(BMP)
         Next
 

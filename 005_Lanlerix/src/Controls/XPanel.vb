@@ -459,6 +459,7 @@ Public Class XPanel
             pevent.Graphics.SmoothingMode = SmoothingMode.AntiAlias
 
             pevent.Graphics.FillRectangle(br, rec)
+            br.Dispose()
 
             ' The watermark needs m_Expanded, so it is absent during an expand animation and
             ' appears once it completes. It is scaled by WaterMarkSize and anchored 2 px from the
@@ -661,7 +662,7 @@ Public Class XPanel
                 m_Expanded = False
                 m_GroupState = GroupState.Standby
                 SetControlsVisible()
-
+                RaiseEvent XpanelCollapsed(Me)
             End If
             RaiseEvent XpanelCollapsing(Me, m_TransitionSizeDelta)
 

@@ -111,7 +111,8 @@ Partial Public Class XPanelCommand
                     index = index + 1
                     Return _commands.Item(index)
                 Catch
-                    Return _commands.Item(0)
+                    ' Out of range gives the first command, item 1 of the collection.
+                    Return _commands.Item(1)
                 End Try
             End Get
         End Property
@@ -131,7 +132,7 @@ Partial Public Class XPanelCommand
         Friend Function GetHitIndex(ByVal Y As Integer) As Integer
             ' Returns the 0-based index of the row whose running total of visible heights first
             ' exceeds Y. Separators count, so a separator can be hit. Example: heights 22, 8, 22
-            ' and Y=25 give totals 22 then 30, so the result is 1.
+            ' and Y=25 give totals 22 then 30, so the result is 1. Below the last row it is -1.
             Dim i As Integer, ch As Command, Counter As Integer
 
             Counter = 0
@@ -144,6 +145,7 @@ Partial Public Class XPanelCommand
                     Return i - 1
                 End If
             Next
+            Return -1
         End Function
         Public ReadOnly Property Count() As Integer
             Get
@@ -280,7 +282,9 @@ Partial Public Class XPanelCommand
         ' resizing the control on every pass.
         If m_GroupState = GroupState.Standby And Me.Height <> g Then Me.Height = g
 
-        e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(20, 0, 0, 255)), 1, CaptionHeight, 22, LastIndex)
+        Using strip As New SolidBrush(Color.FromArgb(20, 0, 0, 255))
+            e.Graphics.FillRectangle(strip, 1, CaptionHeight, 22, LastIndex)
+        End Using
         TopCmd = CaptionHeight + CommandTop
         Dim bg As Brush = IIf(Me.Enabled, Brushes.Black, Brushes.Gray)
         ' g is reused as the loop index after holding the height.
@@ -314,8 +318,10 @@ Partial Public Class XPanelCommand
                     If Commands.Item(g).Text <> "" Then
                         SepLeft = ImageLeft + ImageSize + 3
                         Dim r As New Rectangle(SepLeft, TopCmd, Me.Width - SepLeft - 10, 20)
-                        e.Graphics.FillRectangle(New Drawing2D.LinearGradientBrush(r, Color.FromArgb(20, 0, 0, 255), Color.White, Drawing2D.LinearGradientMode.Horizontal), r)
-                        e.Graphics.DrawString(Commands.Item(g).Text, New Font(Me.cmdFont, FontStyle.Bold), bg, ImageLeft, TopCmd + 2)
+                        Using gradient As New Drawing2D.LinearGradientBrush(r, Color.FromArgb(20, 0, 0, 255), Color.White, Drawing2D.LinearGradientMode.Horizontal), bold As New Font(Me.cmdFont, FontStyle.Bold)
+                            e.Graphics.FillRectangle(gradient, r)
+                            e.Graphics.DrawString(Commands.Item(g).Text, bold, bg, ImageLeft, TopCmd + 2)
+                        End Using
                     End If
                 End If
                 TopCmd = TopCmd + Commands.Item(g).Height
@@ -346,7 +352,8 @@ Partial Public Class XPanelCommand
         Me.Invalidate()
     End Sub
     Protected Overrides Sub OnMouseUp(ByVal e As System.Windows.Forms.MouseEventArgs)
-        If SelectedIndex <> -1 Then ProcessClick(SelectedIndex)
+        MyBase.OnMouseUp(e)
+        If e.Button = MouseButtons.Left AndAlso SelectedIndex <> -1 Then ProcessClick(SelectedIndex)
     End Sub
     Private Sub ProcessClick(ByVal Index As Integer)
         If Index = -1 Then Return

@@ -67,10 +67,11 @@ Partial Public Class XPanelList
 #End Region
 
     Private Sub xpanelList_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' Key numbering resumes after panels added before Load, so Tags stay unique.
+        ' Key numbering resumes after panels added before Load, removed ones included, so Tags
+        ' stay unique.
         Me.BackColor = m_BgColorDark
         'aktualnie zajmowane miejsce
-        m_NextControlKey = m_ControlList.Count
+        m_NextControlKey = Math.Max(m_NextControlKey, m_ControlList.Count)
     End Sub
 
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
@@ -95,6 +96,7 @@ Partial Public Class XPanelList
         g = New System.Drawing.Drawing2D.LinearGradientBrush(Me.DisplayRectangle, m_BgColorLight, m_BgColorDark, System.Drawing.Drawing2D.LinearGradientMode.ForwardDiagonal)
 
         pevent.Graphics.FillRectangle(g, Me.DisplayRectangle)
+        g.Dispose()
 
         Dim ImgFx As ImageUtility, po As Point
         If Not Me.BackgroundImage Is Nothing Then

@@ -71,7 +71,7 @@ Namespace Controls
             Dim ButtonRect As Rectangle
             ButtonRect = New Rectangle(Me.Width - MyDROPDOWNWIDTH, 0, MyDROPDOWNWIDTH, Me.Height)
             ' In read-only mode the drop-down button area is painted white, hiding the arrow.
-            If Not Me.EditMode Then g.FillRectangle(New SolidBrush(Color.White), ButtonRect)
+            If Not Me.EditMode Then g.FillRectangle(Brushes.White, ButtonRect)
         End Sub
 
         Public Sub PaintFlatControlBorder(ByVal g As Graphics)
@@ -96,8 +96,10 @@ Namespace Controls
             Else
                 ' Read-only mode fills the whole control white and draws only a bottom line, so
                 ' the box looks like a plain field.
-                g.FillRectangle(New SolidBrush(Color.White), BorderRect)
-                g.DrawLine(New Pen(BorderColor), BorderRect.Left, BorderRect.Bottom - 1, BorderRect.Right, BorderRect.Bottom - 1)
+                g.FillRectangle(Brushes.White, BorderRect)
+                Using line As New Pen(BorderColor)
+                    g.DrawLine(line, BorderRect.Left, BorderRect.Bottom - 1, BorderRect.Right, BorderRect.Bottom - 1)
+                End Using
             End If
         End Sub
 
@@ -147,7 +149,11 @@ Namespace Controls
 
 
             G.FillEllipse(BrushEnc, r)
-            G.DrawString("!", New Font(Me.Font, FontStyle.Bold), BrushLit, r.Left + 4, 4)
+            Using bold As New Font(Me.Font, FontStyle.Bold)
+                G.DrawString("!", bold, BrushLit, r.Left + 4, 4)
+            End Using
+            BrushEnc.Dispose()
+            BrushLit.Dispose()
         End Sub
 
 #Region " Zarzadzanie gotfocus, lostfocus "
@@ -259,10 +265,12 @@ Namespace Controls
                 Return _EditMode
             End Get
             Set(ByVal Value As Boolean)
+                Dim Zmiana As Boolean = Value <> _EditMode
                 _EditMode = Value
                 ' Outside the designer, leaving edit mode remembers the current style and switches
-                ' to Simple; returning to edit mode restores it.
-                If Not MyBase.DesignMode Then
+                ' to Simple; returning to edit mode restores it. Setting the mode the box is
+                ' already in leaves the style alone.
+                If Not MyBase.DesignMode AndAlso Zmiana Then
                     If Value Then
                         DropDownStyle = InternalDropDownStyle
                     Else
@@ -348,16 +356,17 @@ Namespace Controls
                 Select Case InternalDropDownStyle
                     Case ComboBoxStyle.DropDown
                         Me.Text = Value
-                    Case ComboBoxStyle.DropDownList
+                    Case ComboBoxStyle.Simple, ComboBoxStyle.DropDownList
+                        ' Simple, the style until edit mode is first turned off, is set like
+                        ' DropDownList, as the getter reads it.
                         If Value.ToString = "" Then
                             Me.SelectedIndex = -1
                             Me.Text = ""
                         Else
-                            Dim obj As WindowListBoxItem
+                            Dim obj As Object
                             obj = GetItemForValue(Value.ToString)
-                            ' GetItemForValue returns an empty structure on a miss, so a Nothing
-                            ' value means no item matched.
-                            If obj.value IsNot Nothing Then
+                            ' GetItemForValue returns Nothing on a miss.
+                            If obj IsNot Nothing Then
                                 Me.SelectedItem = obj
                             Else
                                 Me.SelectedIndex = -1
@@ -369,12 +378,14 @@ Namespace Controls
                 Me.Modified = False
             End Set
         End Property
-        Private Function GetItemForValue(ByVal Value As String) As WindowListBoxItem
-            Dim obj As WindowListBoxItem
+        Private Function GetItemForValue(ByVal Value As String) As Object
+            Dim obj As Object
             ' A dot is also tried as a comma, so "1.5" finds an item whose value is "1,5".
             Dim s As String = Value.Replace(".", ",")
             For Each obj In Me.Items
-                If obj.value = Value Or obj.value = s Then Return obj
+                ' A plain string item, such as "Tak" or "Nie" for Boolean, is its own value.
+                Dim v As String = If(TypeOf obj Is WindowListBoxItem, CType(obj, WindowListBoxItem).value, obj.ToString)
+                If v = Value Or v = s Then Return obj
             Next
             Return Nothing
         End Function
@@ -388,9 +399,10 @@ Namespace Controls
                 prot_IsValid = False
             ElseIf Text.Trim.Length > 0 Then
                 Dim o As Object
-                ' Any exception while reading Value becomes the message for the configured type.
+                ' Value is read unconverted, so it is converted to Type here; any exception becomes
+                ' the message for the configured type.
                 Try
-                    o = Value
+                    o = Convert.ChangeType(Value, Me.Type)
                 Catch
                     ErrorMessage = ControlHelp.GetErrorMessageForType(Me.Type.Name)
                     prot_IsValid = False

@@ -204,7 +204,7 @@ Public Class dsGrid
             ValX = ColumnsPos(ColumnIndex).Left
 
             If ValX >= HScrollBar1.Value AndAlso _
-                ValY < (MeWidth - HScrollBar1.Value) Then
+                ValY < (MeWidth + HScrollBar1.Value) Then
 
                 Return True
             Else
@@ -1047,7 +1047,8 @@ Public Class dsGrid
                 ' The selection is carried across the sort by Key. The first row with the same Key
                 ' after sorting becomes selected, so duplicate keys can land on a different row.
                 TmpStr = ""
-                If Not SelectedItemIndex = -1 Then
+                ' The insert row (-2) has no item, and so no Key.
+                If SelectedItem IsNot Nothing Then
                     TmpStr = SelectedItem.Key
                 End If
 
@@ -1291,8 +1292,11 @@ Public Class dsGrid
             Case Keys.NumPad9
                 buffor += "9"
 
-            Case Else
+            Case Keys.A To Keys.Z, Keys.D0 To Keys.D9, Keys.Space
                 buffor += Chr(e.KeyValue)
+            Case Else
+                ' Modifier, function and punctuation keys are no part of the text searched for.
+                Return False
         End Select
         ''Change to uppercase
         buffor = buffor.ToUpper
@@ -1378,14 +1382,16 @@ Public Class dsGrid
         ''Long item
         ItemIndex = 0
         maxlength = 0
-        For ix As Int32 = 1 To Items.Count - 1
+        For ix As Int32 = 0 To Items.Count - 1
             tmp = Items(ix).Column(ColumnIndex)
             If tmp.Length > maxlength Then
                 ItemIndex = ix
                 maxlength = tmp.Length
             End If
         Next
-        ColSize = Me.CreateGraphics().MeasureString(Items(ItemIndex).Column(ColumnIndex), Font)
+        Using g As Graphics = Me.CreateGraphics()
+            ColSize = g.MeasureString(Items(ItemIndex).Column(ColumnIndex), Font)
+        End Using
         ' Cell text gets 10 px of padding. A longer header caption gets 20 px instead, and the
         ' result is never under 40 px.
         Value = ColSize.Width + 10
@@ -1394,7 +1400,9 @@ Public Class dsGrid
             tmp = Columns(ColumnIndex).Text
 
             If tmp.Length > maxlength Then
-                ColSize = Me.CreateGraphics().MeasureString(tmp, Font)
+                Using g As Graphics = Me.CreateGraphics()
+                    ColSize = g.MeasureString(tmp, Font)
+                End Using
                 Value = ColSize.Width + 20
             End If
         End If
@@ -1424,6 +1432,8 @@ Public Class dsGrid
 #End Region
 #Region "mark, act"
     Private Sub MarkCurrent()
+        ' The mark commands work on the selected row, and a click below the rows selects none.
+        If Me.SelectedItem Is Nothing Then Exit Sub
         Me.SelectedItem.Marked = True
         Me.MeRefresh(False)
     End Sub
@@ -1432,6 +1442,7 @@ Public Class dsGrid
         Dim tmp As String
         Dim ix As Int32
         Dim l As Int32
+        If Me.SelectedItem Is Nothing Then Exit Sub
         tmp = Me.SelectedItem.Column(SelectedItemColumnIndex)
         l = 0
         For ix = 0 To Me.Items.Count - 1
@@ -1454,6 +1465,7 @@ Public Class dsGrid
         Dim tmp As String
         Dim ix As Int32
         Dim l As Int32
+        If Me.SelectedItem Is Nothing Then Exit Sub
         tmp = Me.SelectedItem.Column(SelectedItemColumnIndex)
         l = 0
         For ix = 0 To Me.Items.Count - 1
@@ -1503,6 +1515,7 @@ Public Class dsGrid
 #End Region
 
     Private Sub MarkClear()
+        If Me.SelectedItem Is Nothing Then Exit Sub
         Me.SelectedItem.Marked = False
         Me.MeRefresh(False)
     End Sub

@@ -520,7 +520,9 @@ Namespace Controls
 
             If EditMode Then
                 'Rysurnek ramki
-                G.DrawRectangle(New System.Drawing.Pen(BorderColor), 0, 0, r.Width - 1, r.Height - 1)
+                Using frame As New System.Drawing.Pen(BorderColor)
+                    G.DrawRectangle(frame, 0, 0, r.Width - 1, r.Height - 1)
+                End Using
 
                 'Ustawie poczatkoego obizsaru dla ikonki komendy:
                 Dim rcmd As New Rectangle(r.Width - 1 - _CmdWidth, 2, _CmdWidth - 1, 16)
@@ -547,7 +549,9 @@ Namespace Controls
                 ' Outside edit mode the white rectangle hides the fixed single border and leaves
                 ' only an underline.
                 G.DrawRectangle(System.Drawing.Pens.White, 0, 0, r.Width - 1, r.Height - 1)
-                G.DrawLine(New System.Drawing.Pen(BorderColor), 0, (r.Height - 1), r.Right, (r.Height - 1))
+                Using line As New System.Drawing.Pen(BorderColor)
+                    G.DrawLine(line, 0, (r.Height - 1), r.Right, (r.Height - 1))
+                End Using
             End If
         End Sub
 
@@ -566,7 +570,9 @@ Namespace Controls
                 bg = Color.FromArgb(179, 138, 196, 242)
             End If
             Dim f1 As Color = Color.FromArgb(80, 0, 0, 80)
-            Call G.FillRectangle(New System.Drawing.SolidBrush(bg), r)
+            Using back As New System.Drawing.SolidBrush(bg)
+                Call G.FillRectangle(back, r)
+            End Using
 
             'Obramowanie
             Dim p1 As New System.Drawing.Pen(b1)
@@ -581,6 +587,8 @@ Namespace Controls
             Call G.DrawLine(p0, r.Right - 1, r.Top + 1, r.Right - 1, r.Bottom - 2)
             Call G.DrawLine(p0, r.Left + 1, r.Top, r.Right - 2, r.Top)
             Call G.DrawLine(p0, r.Left + 1, r.Bottom - 1, r.Right - 2, r.Bottom - 1)
+            p1.Dispose()
+            p0.Dispose()
 
             Select Case Me._CommandMode
                 Case enCommandMode.Down
@@ -612,7 +620,11 @@ Namespace Controls
             End If
             Call G.FillEllipse(c1, r)
 
-            Call G.DrawString("!", New System.Drawing.Font(Me.Font, FontStyle.Bold), c2, r.Left + 4, 4)
+            Using bold As New System.Drawing.Font(Me.Font, FontStyle.Bold)
+                Call G.DrawString("!", bold, c2, r.Left + 4, 4)
+            End Using
+            c1.Dispose()
+            c2.Dispose()
         End Sub
 
 #Region "Command !"
@@ -756,11 +768,13 @@ Namespace Controls
                     f1 = 0
 
                     positicoma = tmp.IndexOf(",")
+                    ' Val reads text that is no number, such as nothing after the comma, as 0; the
+                    ' type check above and the length check below report it.
                     If positicoma = -1 Then
-                        f = CType(tmp, Decimal)
+                        f = Val(tmp)
                     Else
-                        f = CType(tmp.Substring(0, positicoma), Decimal)
-                        f1 = CType(tmp.Substring(positicoma + 1), Decimal)
+                        f = Val(tmp.Substring(0, positicoma))
+                        f1 = Val(tmp.Substring(positicoma + 1))
 
                         If tmp.Substring(positicoma + 1).Length < 2 Then
                             ErrorMessage = "Nieprawidłowa ilość minut!"
@@ -890,7 +904,7 @@ Namespace Controls
             Dim i As Integer = 0
             ' An empty entry returns before the item list is read, so clearing the field never
             ' selects a suggestion.
-            If str.Length = 0 Then
+            If str.Length = 0 OrElse _AutoCompleteItems Is Nothing Then
                 Return ""
             End If
             Dim upp As Integer = _AutoCompleteItems.Length - 1
@@ -994,15 +1008,18 @@ Namespace Controls
 
 #Region "Allignment property"
 
-        Private _Align As HorizontalAlignment = HorizontalAlignment.Center
+        ' -1 while no alignment is saved, that is outside edit mode.
+        Private _Align As HorizontalAlignment = CType(-1, HorizontalAlignment)
         Private Sub SetAlignment()
 
-            ' Entering edit mode saves the current alignment and forces left alignment.
+            ' Entering edit mode saves the current alignment once and forces left alignment;
+            ' leaving it puts the saved one back.
             If _EditMode Then 'w trybie Edycji Wyrownywanie Lewo
-                _Align = Me.TextAlign
+                If _Align = -1 Then _Align = Me.TextAlign
                 Me.TextAlign = HorizontalAlignment.Left
-            ElseIf _Align <> HorizontalAlignment.Center AndAlso Me.TextAlign <> Me._Align Then
+            ElseIf _Align <> -1 Then
                 Me.TextAlign = Me._Align
+                _Align = CType(-1, HorizontalAlignment)
             End If
 
 

@@ -205,6 +205,8 @@ Namespace Controls
             For Each ctrl1 As Control In Ctrl.Controls
                 If TypeOf ctrl1 Is idsControl Then
                     lst.Add(ctrl1)
+                Else
+                    AddControls(ctrl1, lst)
                 End If
             Next
         End Sub
@@ -368,8 +370,9 @@ Namespace Controls
 
         Private Function SetParameters(ByVal SqlString As String) As String
             Dim prm As SqlParameter
+            ' Names match in any letter case; the SQL and the values put in keep theirs.
             For Each prm In cmd.Parameters
-                SqlString = SqlString.ToUpper.Replace(prm.ParameterName.ToUpper + " ", ValueToSql(prm.SqlDbType, prm.Value) + " ")
+                SqlString = Replace(SqlString, prm.ParameterName + " ", ValueToSql(prm.SqlDbType, prm.Value) + " ", Compare:=CompareMethod.Text)
             Next
             Return SqlString
         End Function
@@ -381,13 +384,13 @@ Namespace Controls
         End Sub
 
         Private Function SetFieldValue(ByVal SqlString As String) As String
-            SqlString = SqlString.ToUpper
             Dim ctrl As idsControl
+            ' As in SetParameters, field names match in any letter case.
             For Each ctrl In _controls
                 If CType(ctrl, Control).Text.Trim = "" Then
-                    SqlString = SqlString.Replace("@" + ctrl.DbFieldName.ToUpper + " ", "Null ")
+                    SqlString = Replace(SqlString, "@" + ctrl.DbFieldName + " ", "Null ", Compare:=CompareMethod.Text)
                 Else
-                    SqlString = SqlString.Replace("@" + ctrl.DbFieldName.ToUpper + " ", ctrl.DbStringValue + " ")
+                    SqlString = Replace(SqlString, "@" + ctrl.DbFieldName + " ", ctrl.DbStringValue + " ", Compare:=CompareMethod.Text)
                 End If
             Next
             Return SqlString

@@ -36,6 +36,11 @@ Public Class ucBanner
     End Sub
 
     Private Sub PokazSlajd(ByVal state As Object)
+        ' The picture is changed on the control's own thread once it has a window.
+        If InvokeRequired Then
+            BeginInvoke(New Threading.TimerCallback(AddressOf PokazSlajd), state)
+            Return
+        End If
         CurrentImage += 1
         If CurrentImage = imglist.Images.Count Then CurrentImage = 0
         PictureBox1.Image = imglist.Images(CurrentImage)

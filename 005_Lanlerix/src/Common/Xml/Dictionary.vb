@@ -92,6 +92,12 @@ Public Class Dictionary
     Public Function GetHashTable(ByVal DictionaryName As String) As Hashtable
         Dim Sections As StringCollection = _xml.AllItemsInSection(DictionaryName)
 
+        ' A missing section is reported as in GetDictionaryTable.
+        If Sections Is Nothing Then
+            MsgBox("Brak słownika: " & DictionaryName & " w: " & _xml.OutputFilename, MsgBoxStyle.Critical, "Błędy instalacji")
+            Return Nothing
+        End If
+
         ' Hashtable.Add throws on a duplicate ID.
         Dim ht As New Hashtable(Sections.Count)
 
@@ -151,7 +157,8 @@ Public Class Dictionary
                 Return s.Substring(0, s.IndexOf("="))
             End If
         Next
-        Return ""
+        ' No item matches.
+        Return -1
     End Function
     Public Function ChangeName(ByVal DictionaryName As String, ByVal ID As String, ByVal NewValue As String) As Boolean
         ' Each change is saved to the file at once.

@@ -32,7 +32,9 @@ Public Class ExtendedFieldBase
         Set(ByVal value As String)
             _control.Text = value
             _Text = value
-            Me.Paint(_control.CreateGraphics)
+            Using g As Graphics = _control.CreateGraphics
+                Me.Paint(g)
+            End Using
         End Set
     End Property
 
@@ -50,8 +52,9 @@ Public Class ExtendedFieldBase
         Dim h, w As Integer
         w = _control.Width
         h = _control.Height
-        Dim p As New Pen(New LinearGradientBrush(New PointF(0, 0), New PointF(w, 0), Color.DarkBlue, Color.White))
-        G.DrawLine(p, 0, h - 1, w, h - 1)
+        Using b As New LinearGradientBrush(New PointF(0, 0), New PointF(w, 0), Color.DarkBlue, Color.White), p As New Pen(b)
+            G.DrawLine(p, 0, h - 1, w, h - 1)
+        End Using
     End Sub
 
 

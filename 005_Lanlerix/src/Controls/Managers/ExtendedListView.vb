@@ -253,7 +253,10 @@ Public Class ExtendedListView
                 If maxvalue.Length < actlen.Length Then maxvalue = actlen
                 ROW = ROW + 1
             End While
-            Dim gr As SizeF = _Control.CreateGraphics.MeasureString(maxvalue, _Control.Font)
+            Dim gr As SizeF
+            Using g As Graphics = _Control.CreateGraphics
+                gr = g.MeasureString(maxvalue, _Control.Font)
+            End Using
 
 
             Dim suma As Integer = CInt(gr.Width + 10)

@@ -39,7 +39,7 @@ Public Class XPanelCommandManager
                 Case Else
                     Priority = 0
             End Select
-            XpPanel.Commands.Add(tokens(0), tokens(1), 0, True, True)
+            XpPanel.Commands.Add(tokens(0), tokens(1), Priority, True, True)
         Next
 
         ' The panel caption comes from the first comment in the section, when there is one.
