@@ -28,14 +28,7 @@ namespace Core.DataModel
         /// </summary>
         public static implicit operator Guid(GuidModel value)
         {
-            Guid returnValue;
-
-            if (value == null)
-                returnValue = default(Guid);
-            else
-                returnValue = value.Result;
-
-            return returnValue;
+            return (value == null) ? default(Guid) : value.Result;
         }
     }
 }

@@ -30,7 +30,7 @@ namespace Core.DataModel
         /// </summary>
         public static implicit operator List<T>(ListModel<T> collection)
         {
-            return (collection != null) ? collection.Items : null; ;
+            return (collection != null) ? collection.Items : null;
         }
     }
 }
