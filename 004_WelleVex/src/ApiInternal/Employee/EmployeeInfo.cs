@@ -1,4 +1,5 @@
 using System;
+using WelleVex.ApiInternal.Role;
 
 namespace WelleVex.ApiInternal.Employee
 {
@@ -16,7 +17,7 @@ namespace WelleVex.ApiInternal.Employee
         /// <summary>
         /// May be null or empty; check for both before reading roles.
         /// </summary>
-        public ApiInternal.Role.RoleModel[] Roles { get; set; }
+        public RoleModel[] Roles { get; set; }
 
         /// <summary>
         /// Null when no login time is recorded.

@@ -5,7 +5,7 @@ namespace WelleVex.ApiInternal.License
     public class LicenseActivationLogJoinResult
     {
         int _licenseId;
-        int _periodOfValidy;
+        int _periodOfValidityMonth;
         int _allowedReactivationQuantity;
         DateTime _activationDate;
 
@@ -16,12 +16,12 @@ namespace WelleVex.ApiInternal.License
         }
 
         /// <summary>
-        /// Stored in a field named _periodOfValidy; the value counts months, not days.
+        /// The value counts months, not days.
         /// </summary>
         public int PeriodOfValidityMonth
         {
-            get { return _periodOfValidy; }
-            set { _periodOfValidy = value; }
+            get { return _periodOfValidityMonth; }
+            set { _periodOfValidityMonth = value; }
         }
 
         public int AllowedReactivationQuantity
