@@ -15,7 +15,7 @@ namespace CloudApiClient
         /// Returns a path under the TempFiles folder without creating the file, so callers must not
         /// assume the file exists.
         /// </summary>
-        public string GetDatabase(string applicationName, string versionNumer)
+        public string GetDatabase(string applicationName, string versionNumber)
         {
             // The folder is created on demand so later writes to the returned path find an
             // existing directory; Directory.CreateDirectory also succeeds if another caller
@@ -37,7 +37,7 @@ namespace CloudApiClient
         /// Always returns the same eleven entries whatever the application name and version; the
         /// arguments are not used.
         /// </summary>
-        public List<ArchiverLibraryModel> GetDatabases(string applicationName, string versionNumer)
+        public List<ArchiverLibraryModel> GetDatabases(string applicationName, string versionNumber)
         {
             var path = Path.Combine(Path.GetTempPath(), "TempFiles");
             if (!Directory.Exists(path))
@@ -116,7 +116,7 @@ namespace CloudApiClient
         /// Reports success for every input, including null or empty arguments and paths that do not
         /// exist.
         /// </summary>
-        public bool RestoreDatabase(string applicationName,string versionNumer,string filePath,string filename)
+        public bool RestoreDatabase(string applicationName,string versionNumber,string filePath,string filename)
         {
             return true;
         }

@@ -15,7 +15,7 @@ namespace Archiver
         private Button loginButton;
         internal TextBox userNameTextBox;
         internal TextBox passwordTextBox;
-        private LinkLabel linkLabel1;
+        private LinkLabel resetPasswordLinkLabel;
         private ErrorProvider loginArchiverErrorProvider;
         private IContainer components = null;
 
@@ -119,7 +119,7 @@ namespace Archiver
             this.userNameLabel = new Label();
             this.passwordLabel = new Label();
             this.loginButton = new Button();
-            this.linkLabel1 = new LinkLabel();
+            this.resetPasswordLinkLabel = new LinkLabel();
             this.loginArchiverErrorProvider = new ErrorProvider(this.components);
             ((ISupportInitialize)(this.loginArchiverErrorProvider)).BeginInit();
             this.SuspendLayout();
@@ -169,15 +169,15 @@ namespace Archiver
             this.loginButton.UseVisualStyleBackColor = true;
             this.loginButton.Click += new EventHandler(this.loginButton_Click);
             // 
-            // linkLabel1
+            // resetPasswordLinkLabel
             // 
-            this.linkLabel1.AutoSize = true;
-            this.linkLabel1.Location = new Point(91, 243);
-            this.linkLabel1.Name = "linkLabel1";
-            this.linkLabel1.Size = new Size(146, 13);
-            this.linkLabel1.TabIndex = 5;
-            this.linkLabel1.TabStop = true;
-            this.linkLabel1.Text = "Przejdź do resetowania hasła";
+            this.resetPasswordLinkLabel.AutoSize = true;
+            this.resetPasswordLinkLabel.Location = new Point(91, 243);
+            this.resetPasswordLinkLabel.Name = "resetPasswordLinkLabel";
+            this.resetPasswordLinkLabel.Size = new Size(146, 13);
+            this.resetPasswordLinkLabel.TabIndex = 5;
+            this.resetPasswordLinkLabel.TabStop = true;
+            this.resetPasswordLinkLabel.Text = "Przejdź do resetowania hasła";
             // 
             // loginArchiverErrorProvider
             // 
@@ -189,7 +189,7 @@ namespace Archiver
             this.AutoScaleDimensions = new SizeF(6F, 13F);
             this.AutoScaleMode = AutoScaleMode.Font;
             this.ClientSize = new Size(342, 351);
-            this.Controls.Add(this.linkLabel1);
+            this.Controls.Add(this.resetPasswordLinkLabel);
             this.Controls.Add(this.loginButton);
             this.Controls.Add(this.passwordLabel);
             this.Controls.Add(this.userNameLabel);

@@ -7,8 +7,6 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.IO;
-using WelleVex.ApiInternal;
-using WinformsAsyncHelper = CloudApiClient.Helpers.WinformsAsyncHelper;
 
 
 namespace CloudApiClient.FormsViews
@@ -173,12 +171,12 @@ namespace CloudApiClient.FormsViews
             // on this row's text not parsing as an Id.
             if (list.Count == 0)
             {
-                var binOrder = new List<StringValue>
+                var placeholderRows = new List<StringValue>
                  {
                      new StringValue("Brak zarchiwizowanych plików")
                  };
 
-                storageFilesDataGridView.DataSource = binOrder;
+                storageFilesDataGridView.DataSource = placeholderRows;
                 storageFilesDataGridView.Columns[0].HeaderText = "Informacja";
                 storageFilesDataGridView.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill;
             }
@@ -277,14 +275,14 @@ namespace CloudApiClient.FormsViews
         /// checked for null.
         /// </summary>
         public EArchiverForm(bool isEditScheduleVisible, string accessCode, Client client, string applicationName,
-            string versionNumer, string method = null, ArchiverPlanInfo archiverPlan = null)
+            string versionNumber, string method = null, ArchiverPlanInfo archiverPlan = null)
         {
             AccessCode = accessCode;
             ApplicationName = applicationName;
             Client = client;
             IsEditScheduleVisible = isEditScheduleVisible;
             Method = method;
-            VersionNumber = versionNumer;
+            VersionNumber = versionNumber;
             // Starts true and is cleared only by ShowNoPlanInformationMethod. It gates refilling
             // the local list when the create tab is reopened.
             IsArchiverPlan = true;
@@ -320,7 +318,7 @@ namespace CloudApiClient.FormsViews
             }
             else
             {
-                this.Shown += Form1_Shown;
+                this.Shown += EArchiverForm_Shown;
 
                 if (Method != "archiverTabPage" && Method != "createArchiveTabPage")
                 {
@@ -332,7 +330,7 @@ namespace CloudApiClient.FormsViews
         /// <summary>
         /// Loads plan, archives and local databases once the window is first shown.
         /// </summary>
-        private void Form1_Shown(object sender, EventArgs e)
+        private void EArchiverForm_Shown(object sender, EventArgs e)
         {
             // Run async code here
             WinformsAsyncHelper.ExecuteAsync(this, new WinformsAsyncHelper.Action(GetDataMethod), new WinformsAsyncHelper.Action(ShowResult));
@@ -439,9 +437,9 @@ namespace CloudApiClient.FormsViews
 
                         // File.Create overwrites an earlier download with the same name in
                         // TempFiles.
-                        using (var Stream = File.Create(filePath))
+                        using (var stream = File.Create(filePath))
                         {
-                            CopyStream.Copy(result.File, Stream);
+                            CopyStream.Copy(result.File, stream);
                         }
 
                         var databaseConnector = DatabaseConnector.Create();
@@ -667,10 +665,10 @@ namespace CloudApiClient.FormsViews
                 scheduleTypePlanResultLabel.BeginInvoke(new SetLabelText(this.SetLabelTextMethod), "Tygodniowy",
                     "scheduleTypePlanResultLabel");
 
-                var dateValue = ParseWeekDays.Parse(model.DayInWeek);
+                var weekDays = ParseWeekDays.Parse(model.DayInWeek);
 
                 scheduleValuePlanResultLabel.BeginInvoke(new SetLabelText(this.SetLabelTextMethod),
-                    string.Format("Liczba tygodni pomiędzy wysyłaniem kopii:\r\n{0}\r\n\r\nDni wysyłek:\r\n{1}", model.WeeklyCount, string.Join(", ", dateValue)),
+                    string.Format("Liczba tygodni pomiędzy wysyłaniem kopii:\r\n{0}\r\n\r\nDni wysyłek:\r\n{1}", model.WeeklyCount, string.Join(", ", weekDays)),
                     "scheduleValuePlanResultLabel");
             }
 

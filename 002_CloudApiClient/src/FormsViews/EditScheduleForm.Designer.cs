@@ -110,7 +110,7 @@ namespace CloudApiClient.FormsViews
             this.weeklyRadioButton.TabIndex = 4;
             this.weeklyRadioButton.Text = "Tygodniowy";
             this.weeklyRadioButton.UseVisualStyleBackColor = true;
-            this.weeklyRadioButton.CheckedChanged += new System.EventHandler(this.weeklyRadioButton2_CheckedChanged);
+            this.weeklyRadioButton.CheckedChanged += new System.EventHandler(this.weeklyRadioButton_CheckedChanged);
             // 
             // monthlyRadioButton
             // 
@@ -121,7 +121,7 @@ namespace CloudApiClient.FormsViews
             this.monthlyRadioButton.TabIndex = 5;
             this.monthlyRadioButton.Text = "Miesięczny";
             this.monthlyRadioButton.UseVisualStyleBackColor = true;
-            this.monthlyRadioButton.CheckedChanged += new System.EventHandler(this.monthlyRadioButton3_CheckedChanged);
+            this.monthlyRadioButton.CheckedChanged += new System.EventHandler(this.monthlyRadioButton_CheckedChanged);
             // 
             // dayMonthly
             // 

@@ -1,6 +1,4 @@
 using System;
-using System.Diagnostics.CodeAnalysis;
-using System.Linq;
 using System.Text;
 using System.Windows.Forms;
 using CloudApiClient.Helpers;
@@ -161,18 +159,18 @@ namespace CloudApiClient.FormsViews
                 }
                 if (monthlyRadioButton.Checked)
                 {
-                    int monthlyMonth;
-                    var result2 = Int32.TryParse(daysMonthlyNumericUpDown.Text, out monthlyMonth);
+                    int monthlyDay;
+                    var isMonthlyDayParsed = Int32.TryParse(daysMonthlyNumericUpDown.Text, out monthlyDay);
                     // Accepts days 1 to 31, the same range as the control's limits.
-                    if (result2 && (monthlyMonth > 0) && (monthlyMonth < 32))
+                    if (isMonthlyDayParsed && (monthlyDay > 0) && (monthlyDay < 32))
                     {
                         // Days 29 to 31 only raise a modal warning before saving. They are still
                         // accepted.
-                        if (monthlyMonth > 28)
+                        if (monthlyDay > 28)
                         {
-                            MessageBox.Show(string.Format("Niektóre miesiące posiadają mniej niż {0} dni. Jeśli taka sytuacja wystąpi to archiwizacja nastąpi w ostatnim dniu miesiąca", monthlyMonth));
+                            MessageBox.Show(string.Format("Niektóre miesiące posiadają mniej niż {0} dni. Jeśli taka sytuacja wystąpi to archiwizacja nastąpi w ostatnim dniu miesiąca", monthlyDay));
                         }
-                        schedule.MonthlyDay = monthlyMonth;
+                        schedule.MonthlyDay = monthlyDay;
                         // The type is set before the month count is checked. An invalid count
                         // discards this object unsaved.
                         schedule.ScheduleType = "Monthly";
@@ -232,14 +230,14 @@ namespace CloudApiClient.FormsViews
             monthlyPanel.Hide();
         }
 
-        private void weeklyRadioButton2_CheckedChanged(object sender, EventArgs e)
+        private void weeklyRadioButton_CheckedChanged(object sender, EventArgs e)
         {
             dailyPanel.Hide();
             weeklyPanel.Show();
             monthlyPanel.Hide();
         }
 
-        private void monthlyRadioButton3_CheckedChanged(object sender, EventArgs e)
+        private void monthlyRadioButton_CheckedChanged(object sender, EventArgs e)
         {
             dailyPanel.Hide();
             weeklyPanel.Hide();
