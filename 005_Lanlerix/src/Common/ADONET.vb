@@ -83,7 +83,7 @@ Public Class ADONET
 
 #Region "Zapytania SELECT"
 
-    Public Shared Function GetQuery(ByVal ConnectionString As String, ByVal Query As String, Optional ByVal SilentMode As Boolean = False, Optional ByVal TitleMSg As String = "ADO.NET") As DataTable
+    Public Shared Function GetQuery(ByVal ConnectionString As String, ByVal Query As String, Optional ByVal SilentMode As Boolean = False, Optional ByVal TitleMsg As String = "ADO.NET") As DataTable
         Dim S As String
         Dim DA As New SqlDataAdapter(Query, ConnectionString)
         Dim DT As New DataTable
@@ -100,7 +100,7 @@ Public Class ADONET
                 S &= vbNewLine & "w: GetQuery" & vbNewLine & vbNewLine
                 S &= "CN:" & BezHasla(ConnectionString) & vbNewLine
 
-                MsgBox(S, MsgBoxStyle.Exclamation, TitleMSg)
+                MsgBox(S, MsgBoxStyle.Exclamation, TitleMsg)
             End If
         Catch ex As Exception
             If SilentMode = False Then
@@ -109,7 +109,7 @@ Public Class ADONET
                 S &= vbNewLine & "w: GetQuery"
                 S &= "CN:" & BezHasla(ConnectionString) & vbNewLine
 
-                MsgBox(S, MsgBoxStyle.Exclamation, TitleMSg)
+                MsgBox(S, MsgBoxStyle.Exclamation, TitleMsg)
             End If
         Finally
             DA.SelectCommand.Connection.Close()
@@ -351,7 +351,7 @@ Public Class ADONET
             Return Sql
         End Function
 
-        Public Function GetSqlFromValues(ByVal ConnectionString As String, ByVal TableName As String, ByVal WhereNames() As String, ByVal WhereValues() As String, ByVal FIeldsNames() As String, ByVal FieldsValues() As String, Optional ByVal Typ As enSqlBuilderType = enSqlBuilderType.Nieznane, Optional ByRef FindID As Long = 0) As String
+        Public Function GetSqlFromValues(ByVal ConnectionString As String, ByVal TableName As String, ByVal WhereNames() As String, ByVal WhereValues() As String, ByVal FieldsNames() As String, ByVal FieldsValues() As String, Optional ByVal Typ As enSqlBuilderType = enSqlBuilderType.Nieznane, Optional ByRef FindID As Long = 0) As String
             Dim Result As String = ""
 
             Result = "SELECT ID FROM " & TableName & " "
@@ -383,8 +383,8 @@ Public Class ADONET
 
             If Typ = enSqlBuilderType.Update Then
                 Result = "UPDATE " & TableName & " SET "
-                For i As Integer = 0 To FIeldsNames.Length - 1
-                    Result &= FIeldsNames(i) & "=" & FieldsValues(i) & ","
+                For i As Integer = 0 To FieldsNames.Length - 1
+                    Result &= FieldsNames(i) & "=" & FieldsValues(i) & ","
                 Next
                 Result = Result.Substring(0, Result.Length - 1)
                 Result &= " " & WhereCommande
@@ -397,7 +397,7 @@ Public Class ADONET
                 Next
 
                 For i As Integer = 0 To FieldsValues.Length - 1
-                    Result &= FIeldsNames(i) & ","
+                    Result &= FieldsNames(i) & ","
                     WhereCommande &= FieldsValues(i) & ","
                 Next
                 Result = Result.Substring(0, Result.Length - 1)

@@ -20,12 +20,12 @@ Public Class DBXML
         WriteDsToXmlFile(ds, XmlFileName)
         ds.Dispose()
     End Sub
-    Public Sub TablesSqlSave(ByVal ConnectionString As String, ByVal TablesSQl As String(,), ByVal XmlFileName As String)
+    Public Sub TablesSqlSave(ByVal ConnectionString As String, ByVal TablesSql As String(,), ByVal XmlFileName As String)
         Dim ds As New DataSet
-        ' TablesSQl has two rows: row 0 holds table names and row 1 their SELECT statements, one
+        ' TablesSql has two rows: row 0 holds table names and row 1 their SELECT statements, one
         ' column per table. For example, {{"a","b"},{"SELECT ...","SELECT ..."}} loads two tables.
-        For i As Integer = 0 To TablesSQl.GetLength(1) - 1
-            DsFromDatabase(ConnectionString, ds, TablesSQl(0, i), TablesSQl(1, i))
+        For i As Integer = 0 To TablesSql.GetLength(1) - 1
+            DsFromDatabase(ConnectionString, ds, TablesSql(0, i), TablesSql(1, i))
         Next
         WriteDsToXmlFile(ds, XmlFileName)
         ds.Dispose()
@@ -97,9 +97,9 @@ Public Class DBXML
                     ' retried with MAX(ID)+1, and the pair is recorded for later tables. For
                     ' example, old id 5 with MAX(ID) = 40 gives new id 41 and stores "5:41".
                     If ADONET.ExecuteQuery(ConnectionString, sqlt + sql, True) = 0 Then
-                        Dim OLDid As Long = dr("id")
+                        Dim OldId As Long = dr("id")
                         Dim NewId As Long = ADONET.GetQuery(ConnectionString, "SELECT MAX(ID) as maxid FROM pracownicy", False, "ADO.NET").Rows(0)(0) + 1
-                        col.Add(OLDid & ":" & NewId)
+                        col.Add(OldId & ":" & NewId)
                         dr("id") = NewId
                         sql = sb.GetInsertSql("pracownicy", dr, True)
                         If ADONET.ExecuteQuery(ConnectionString, sqlt + sql, True) = 0 Then
@@ -164,21 +164,21 @@ Public Class DBXML
         For Each line In colid
             Const c As Char = ":"c
             Dim myt As String() = line.Split(c)
-            Dim OLdItem As Long = myt(0)
+            Dim OldItem As Long = myt(0)
             Dim NewItem As Long = myt(1)
-            If Row("prac_id") = OLdItem Then
+            If Row("prac_id") = OldItem Then
                 Row("prac_id") = NewItem
                 Exit For
             End If
         Next
     End Sub
 
-    Private Sub DsFromDatabase(ByVal ConnectionString As String, ByRef Ds As DataSet, ByVal TableName As String, Optional ByVal SQl As String = "")
+    Private Sub DsFromDatabase(ByVal ConnectionString As String, ByRef Ds As DataSet, ByVal TableName As String, Optional ByVal Sql As String = "")
         ' An empty SQL string means the whole table is read.
-        If SQl = "" Then
-            SQl = "SELECT * FROM " & TableName
+        If Sql = "" Then
+            Sql = "SELECT * FROM " & TableName
         End If
-        Dim da As New SqlDataAdapter(SQl, ConnectionString)
+        Dim da As New SqlDataAdapter(Sql, ConnectionString)
         ' The DataTable is named after TableName, and DsToDatabase matches that name against
         ' database tables on load. Filling the same name twice appends rows to one DataTable.
         da.Fill(Ds, TableName)

@@ -5,11 +5,11 @@ Public Class FieldInformation
 
     Private _Dt As DataTable
 
-    Public Sub New(ByVal COnnectionString As String, ByVal TableName As String)
+    Public Sub New(ByVal ConnectionString As String, ByVal TableName As String)
         Dim sql As String = "SELECT * FROM "
         sql += "syscolumns INNER JOIN sysobjects ON syscolumns.id=sysobjects.id "
         sql += "WHERE sysobjects.name='" + Replace(TableName, "'", "''") + "'"
-        _Dt = ADONET.GetQuery(COnnectionString, sql, False, "ADO.NET")
+        _Dt = ADONET.GetQuery(ConnectionString, sql, False, "ADO.NET")
     End Sub
 
     Public Function FieldMaxLength(ByVal FieldName As String) As Integer

@@ -1,5 +1,5 @@
 Imports Microsoft.Win32
-Imports ticRegistry = Microsoft.Win32.Registry
+Imports Win32Registry = Microsoft.Win32.Registry
 Namespace Common
 Public Class Registry
     ''' <summary>
@@ -7,10 +7,10 @@ Public Class Registry
     ''' LocalMachine.
     ''' </summary>
     Public Shared Function GetLocalMachineKeyValue(ByVal SectionName As String, ByVal KeyName As String, ByVal DefaultValue As String) As Object
-        Using RegKey As RegistryKey = ticRegistry.LocalMachine.OpenSubKey(SectionName)
+        Using RegKey As RegistryKey = Win32Registry.LocalMachine.OpenSubKey(SectionName)
             If RegKey Is Nothing Then
                 'Rejestr nie istnieje
-                ticRegistry.LocalMachine.CreateSubKey(SectionName).Close()
+                Win32Registry.LocalMachine.CreateSubKey(SectionName).Close()
                 Return DefaultValue
             Else
                 ' DefaultValue also comes back when the section exists but KeyName is absent.
@@ -22,12 +22,12 @@ Public Class Registry
         'SectionName -> To Dokad zapiszemy np "Software\ticketosModzer"
         'KeyName -> Nazwa poidrowzialu np "DrukarkaLinux"
         'Value -> Obiekt jaki chcemy wstawinc "127.0.0.1:515"
-        Dim RegKey As RegistryKey = ticRegistry.LocalMachine.OpenSubKey(SectionName, True)
+        Dim RegKey As RegistryKey = Win32Registry.LocalMachine.OpenSubKey(SectionName, True)
         If RegKey Is Nothing Then
             'Rejestr nie istnieje
-            ticRegistry.LocalMachine.CreateSubKey(SectionName).Close()
+            Win32Registry.LocalMachine.CreateSubKey(SectionName).Close()
             ' Opened again with write access because the key returned by CreateSubKey is not kept.
-            RegKey = ticRegistry.LocalMachine.OpenSubKey(SectionName, True)
+            RegKey = Win32Registry.LocalMachine.OpenSubKey(SectionName, True)
             RegKey.SetValue(KeyName, Value)
         Else
             RegKey.SetValue(KeyName, Value)

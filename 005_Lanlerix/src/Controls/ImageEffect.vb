@@ -108,7 +108,7 @@ Public Class ImageEffect
 
     Function translate(ByVal img As Image, ByVal red As Single, ByVal green As Single, ByVal blue As Single, Optional ByVal alpha As Single = 0) As Boolean
 
-        Dim colorMatfloati As ColorMatrix
+        Dim matrix As ColorMatrix
         ' ColorMatrix works on channels scaled 0 to 1, so offsets given in 0 to 255 are divided
         ' first. For example, red 51 adds 0.2.
         red /= 255
@@ -122,14 +122,14 @@ Public Class ImageEffect
             New Single() {0, 0, 0, 1, 0}, _
             New Single() {red, green, blue, alpha, 1}}
 
-        colorMatfloati = New ColorMatrix(ptsArray)
-        Return draw_adjusted_image(img, colorMatfloati)
+        matrix = New ColorMatrix(ptsArray)
+        Return draw_adjusted_image(img, matrix)
 
     End Function
 
     Friend Function grayscale(ByVal img As Image) As Boolean
 
-        Dim colorMatfloati As ColorMatrix
+        Dim matrix As ColorMatrix
         ' The luminance weights sum to 1, so white stays white.
         Dim ptsArray()() As Single = {New Single() {0.299, 0.299, 0.299, 0, 0}, _
             New Single() {0.587, 0.587, 0.587, 0, 0}, _
@@ -137,14 +137,14 @@ Public Class ImageEffect
             New Single() {0, 0, 0, 1, 0}, _
             New Single() {0, 0, 0, 0, 1}}
 
-        colorMatfloati = New ColorMatrix(ptsArray)
-        Return draw_adjusted_image(img, colorMatfloati)
+        matrix = New ColorMatrix(ptsArray)
+        Return draw_adjusted_image(img, matrix)
 
     End Function
 
     Friend Function negative(ByVal img As Image) As Boolean
 
-        Dim colorMatfloati As ColorMatrix
+        Dim matrix As ColorMatrix
         ' Each channel becomes 1 minus itself: -1 times the channel plus 1 from the last row.
         Dim ptsArray()() As Single = {New Single() {-1, 0, 0, 0, 0}, _
             New Single() {0, -1, 0, 0, 0}, _
@@ -152,8 +152,8 @@ Public Class ImageEffect
             New Single() {0, 0, 0, 1, 0}, _
             New Single() {1, 1, 1, 0, 1}}
 
-        colorMatfloati = New ColorMatrix(ptsArray)
-        Return draw_adjusted_image(img, colorMatfloati)
+        matrix = New ColorMatrix(ptsArray)
+        Return draw_adjusted_image(img, matrix)
 
     End Function
 
@@ -203,7 +203,7 @@ Public Class ImageEffect
             Throw New ArgumentOutOfRangeException("textureTransparency must be between 0 and 1.")
         End If
 
-        Dim newR As Integer
+        Dim newAlpha As Integer
         MakeImageGrayscale(texture)
 
 
@@ -213,8 +213,8 @@ Public Class ImageEffect
                 Dim pixel As Color = texture.GetPixel(i, j)
                 ' After greying, R holds the luminance, so brighter texture pixels become more
                 ' opaque. For example, R 200 with transparency 0.5 gives alpha 100.
-                newR = CInt(pixel.R * textureTransparency)
-                pixel = Color.FromArgb(newR, pixel)
+                newAlpha = CInt(pixel.R * textureTransparency)
+                pixel = Color.FromArgb(newAlpha, pixel)
                 texture.SetPixel(i, j, pixel)
             Next j
         Next i

@@ -14,7 +14,7 @@ Namespace Controls
             Extended
         End Enum
 
-        'Mo¿liwe tryby komend.
+        'Możliwe tryby komend.
         Public Enum CommandMode
             Add
             Edit

@@ -268,7 +268,7 @@ Partial Public Class XPanelCommand
     Private Const TextLeft As Integer = ImageLeft + ImageSize + 6
     Private SelectedIndex As Integer = -1
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
-        Dim LastIndex, g, TopCmd, IsSelected, SepLeft, SepRight As Integer, Img As Image
+        Dim LastIndex, g, TopCmd, IsSelected, SepLeft As Integer, Img As Image
         MyBase.OnPaint(e)
         If Not IsExpanded Then Return
 

@@ -572,8 +572,8 @@ Public Class dsGrid
     Private Sub picDetail_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles picDetail.Paint
         Dim ix As Int32
         Dim jx As Int32
-        Dim TextWidh As Int32
-        Dim TextHeight As Int32
+        Dim TextWidth As Int32
+        Dim TextLeft As Int32
         Dim tmpstr As String
 
         If ColumnsPos Is Nothing Then Exit Sub
@@ -695,21 +695,21 @@ Public Class dsGrid
 
                     Select Case Me.Columns(jx).Alignment
                         Case Windows.Forms.HorizontalAlignment.Left
-                            ' TextHeight holds the text's x position here. Left-aligned text
-                            ' starts 4 px in, and 16 px further when a row image is drawn.
-                            TextHeight = Me.ColumnsPos(jx).Left + 4
-                            If CurrentImageIndex Then TextHeight += 16
+                            ' Left-aligned text starts 4 px in, and 16 px further when a row image
+                            ' is drawn.
+                            TextLeft = Me.ColumnsPos(jx).Left + 4
+                            If CurrentImageIndex Then TextLeft += 16
                         Case Windows.Forms.HorizontalAlignment.Center
-                            TextWidh = e.Graphics.MeasureString(tmpstr, Me.Font).Width
-                            TextHeight = Me.ColumnsPos(jx).Left + ((Me.ColumnsPos(jx).Width - TextWidh) / 2)
+                            TextWidth = e.Graphics.MeasureString(tmpstr, Me.Font).Width
+                            TextLeft = Me.ColumnsPos(jx).Left + ((Me.ColumnsPos(jx).Width - TextWidth) / 2)
                             ' Centered text in a row with an image starts no further left than x
                             ' 20, past the 16 px image.
-                            If CurrentImageIndex And TextHeight < 20 Then TextHeight = 20
+                            If CurrentImageIndex And TextLeft < 20 Then TextLeft = 20
 
                         Case Windows.Forms.HorizontalAlignment.Right
-                            TextWidh = e.Graphics.MeasureString(tmpstr, Me.Font).Width
+                            TextWidth = e.Graphics.MeasureString(tmpstr, Me.Font).Width
                             ' Right-aligned text ends 4 px before the column's right edge.
-                            TextHeight = Me.ColumnsPos(jx).Right - (TextWidh) - 4
+                            TextLeft = Me.ColumnsPos(jx).Right - (TextWidth) - 4
 
                     End Select
 
@@ -717,7 +717,7 @@ Public Class dsGrid
                     With e.Graphics
                         ' The text box is 14 px high and 4 px narrower than the column, so long
                         ' text is clipped at the cell.
-                        .DrawString(tmpstr, Me.Font, BrushNotSelectedColor, New RectangleF(TextHeight, GridHeight, Me.ColumnsPos(jx).Width - 4, 14))
+                        .DrawString(tmpstr, Me.Font, BrushNotSelectedColor, New RectangleF(TextLeft, GridHeight, Me.ColumnsPos(jx).Width - 4, 14))
                     End With
                 Next
             Next
@@ -890,9 +890,9 @@ Public Class dsGrid
 
     Private Function ConvertScreenPositionYToItem(ByVal y As Int32) As Int32
 
-        ' 18 equals ItemHeight. Example: y 40 with the window starting at 10 gives row 12. The row
-        ' just past the last item maps to -2 only in insert mode; anything further is -1.
-        y = Int(y / 18) + Me.WindowStartItemIndex
+        ' Example: y 40 with the window starting at 10 gives row 12. The row just past the last
+        ' item maps to -2 only in insert mode; anything further is -1.
+        y = Int(y / ItemHeight) + Me.WindowStartItemIndex
         If y > (Me.Items.Count - 1) Then
             If (Me.InsertMode And y = Me.Items.Count) Then
                 Return -2
@@ -1007,7 +1007,7 @@ Public Class dsGrid
 
     End Sub
     Private Sub picHeader_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picHeader.MouseUp
-        Dim Itma As Int32
+        Dim ix As Int32
         Dim TmpStr As String
         If e.Button = Windows.Forms.MouseButtons.Right Then
 
@@ -1054,9 +1054,9 @@ Public Class dsGrid
 
                 Me.Items.Sort(Me._SortedColumnIndex, Me._SortOrder, Me.Columns(Me._SortedColumnIndex).DataType)
                 If Not TmpStr = "" Then
-                    For Itma = 0 To Me.Items.Count - 1
-                        If Me.Items(Itma).Key = TmpStr Then
-                            Me.SelectedItemIndex = Itma
+                    For ix = 0 To Me.Items.Count - 1
+                        If Me.Items(ix).Key = TmpStr Then
+                            Me.SelectedItemIndex = ix
                             Exit For
                         End If
                     Next
@@ -1124,16 +1124,15 @@ Public Class dsGrid
     End Sub
 
     Private Sub VScrollBar1_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles VScrollBar1.ValueChanged
-        ' 18 is ItemHeight written out. The scroll value is in pixels, so value 90 starts the
-        ' window at item 5.
-        Me.WindowStartItemIndex = Int(Me.VScrollBar1.Value / 18)
+        ' The scroll value is in pixels, so value 90 starts the window at item 5.
+        Me.WindowStartItemIndex = Int(Me.VScrollBar1.Value / ItemHeight)
         Dim RNG As Int32 = Me.Items.Count + 1
         If Me._InsertMode Then RNG += 1
         RNG += Me._InfoLines
         ' Caps the first visible row. Example: 40 items, no insert row, no info lines, detail 360
         ' px high gives RNG = 41 - (20 - 1) = 22. OnMouseWheel can set Value up to Maximum, beyond
         ' what the thumb reaches, so this cap is what keeps the window inside the rows.
-        RNG = RNG - ((Int(Me.picDetail.Height / 18)) - 1)
+        RNG = RNG - ((Int(Me.picDetail.Height / ItemHeight)) - 1)
 
         If Me.WindowStartItemIndex > RNG Then Me.WindowStartItemIndex = RNG
 
@@ -1250,7 +1249,7 @@ Public Class dsGrid
             Case Else
                 ' Any other key feeds the type-ahead search. It returns before the visibility
                 ' check and SelectedXYItemChanged, and Find scrolls to the match itself.
-                e.Handled = processFInd(e)
+                e.Handled = ProcessFind(e)
                 Exit Sub
         End Select
 
@@ -1262,7 +1261,7 @@ Public Class dsGrid
 
     End Sub
 #End Region
-    Private Function processFInd(ByVal e As System.Windows.Forms.KeyEventArgs) As Boolean
+    Private Function ProcessFind(ByVal e As System.Windows.Forms.KeyEventArgs) As Boolean
         Select Case e.KeyValue
             ' Enter (13), Delete (46) and Backspace (8) reset the search buffer.
             Case 13, 46, 8
@@ -2199,10 +2198,6 @@ Public Class dsGrid
     Private _ColumnMouseDown As Boolean = False
 
 
-    ''' <summary>
-    ''' 18 also appears as a literal in ConvertScreenPositionYToItem and VScrollBar1_ValueChanged;
-    ''' all three must match.
-    ''' </summary>
     Friend Const ItemHeight As Int32 = 18
     ''' <summary>
     ''' x of the resize preview line, or -1 when no column is being resized.

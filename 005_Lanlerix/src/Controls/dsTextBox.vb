@@ -731,7 +731,7 @@ Namespace Controls
             Dim Value As Object
             Dim reg As Regex
             Dim f, f1 As Decimal
-            Dim positicoma As Integer
+            Dim commaPosition As Integer
             Dim tmp As String
 
             _IsValidated = True
@@ -767,16 +767,16 @@ Namespace Controls
                     f = 0
                     f1 = 0
 
-                    positicoma = tmp.IndexOf(",")
+                    commaPosition = tmp.IndexOf(",")
                     ' Val reads text that is no number, such as nothing after the comma, as 0; the
                     ' type check above and the length check below report it.
-                    If positicoma = -1 Then
+                    If commaPosition = -1 Then
                         f = Val(tmp)
                     Else
-                        f = Val(tmp.Substring(0, positicoma))
-                        f1 = Val(tmp.Substring(positicoma + 1))
+                        f = Val(tmp.Substring(0, commaPosition))
+                        f1 = Val(tmp.Substring(commaPosition + 1))
 
-                        If tmp.Substring(positicoma + 1).Length < 2 Then
+                        If tmp.Substring(commaPosition + 1).Length < 2 Then
                             ErrorMessage = "Nieprawidłowa ilość minut!"
                         ElseIf f1 > 59 Then
                             ErrorMessage = "Nieprawidłowa ilość minut!"
@@ -882,15 +882,15 @@ Namespace Controls
                 'zaznaczany jest element, znaleziony element ma biex to jest pierwszy mozliwy element 
                 ' jesli element juz jest wypełniony po Backspace wykasowany zostanie ostatni znak
 
-                Dim UserStringLenght As Integer = Me.Text.Length
-                Dim sl As Integer = f.Length - UserStringLenght
+                Dim UserStringLength As Integer = Me.Text.Length
+                Dim sl As Integer = f.Length - UserStringLength
 
                 ' Assigning Text re-enters OnTextChanged. Example: items {"Tak","Nie"} and typed
-                ' "t" give f = "Tak", UserStringLenght = 1 and sl = 2. The text becomes "Tak" with
+                ' "t" give f = "Tak", UserStringLength = 1 and sl = 2. The text becomes "Tak" with
                 ' "ak" selected, so the next keystroke replaces the suggested tail.
                 Me.Text = f
 
-                Me.SelectionStart = UserStringLenght
+                Me.SelectionStart = UserStringLength
                 Me.SelectionLength = sl
 
                 Return True

@@ -1,8 +1,6 @@
 Imports System.Xml
 Imports System.Xml.XPath
 Imports System.Collections.Specialized
-Imports Lanlerix.Common.Mapowania
-Imports Lanlerix.MagicLibrary
 Imports System.Windows.Forms
 Namespace Common.Xml
 ''' <summary>

@@ -33,13 +33,13 @@ Public Class XMLMagicMenu
         ' directory.
         Me.New("menu.xml", MenuName)
     End Sub
-    Public Sub New(ByVal XMlFileName As String, ByVal MenuName As String)
+    Public Sub New(ByVal XMLFileName As String, ByVal MenuName As String)
         _MenuName = MenuName
-        _XMLFileName = XMlFileName
-        _xml = New IniFileReader(XMlFileName, True)
+        _XMLFileName = XMLFileName
+        _xml = New IniFileReader(XMLFileName, True)
     End Sub
-    Public Sub New(ByVal XMlFileName As String, ByVal MenuName As String, ByVal MenuImageList As ImageList)
-        Me.New(XMlFileName, MenuName)
+    Public Sub New(ByVal XMLFileName As String, ByVal MenuName As String, ByVal MenuImageList As ImageList)
+        Me.New(XMLFileName, MenuName)
         _MenuImageList = MenuImageList
     End Sub
 #End Region

@@ -27,9 +27,9 @@ Public Class ExtendedListView
     Private _SortedColumn As Integer = 1
     Private _FilledFrom As DataTable
 
-    Public Sub New(ByVal ConnectedControl As ListView, ByVal XMLFIleMapowanie As String)
+    Public Sub New(ByVal ConnectedControl As ListView, ByVal XMLFileMapowanie As String)
         _Control = ConnectedControl
-        _XmlFileMapping = XMLFIleMapowanie
+        _XmlFileMapping = XMLFileMapowanie
         Init()
     End Sub
 

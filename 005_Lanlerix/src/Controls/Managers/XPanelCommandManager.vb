@@ -1,5 +1,3 @@
-Imports Crownwood.Magic.Controls
-Imports Lanlerix.MagicLibrary
 Imports Lanlerix.Common.Xml
 
 Namespace Controls.Managers
