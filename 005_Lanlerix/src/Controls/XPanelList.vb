@@ -20,7 +20,7 @@ Partial Public Class XPanelList
     ''' Keys are the Integer Tag values, so enumeration follows the order in which panels were
     ''' added.
     ''' </summary>
-    Private m_ControlList As New SortedList(CType(m_xpanelComparer, System.Collections.IComparer))
+    Private m_ControlList As New SortedList(m_xpanelComparer)
     Private m_NextControlKey As Integer = 0
 #End Region
 
